@@ -1,0 +1,4 @@
+Partial Public Class frmDevice
+Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,11 @@
+Imports JRO
+Imports CalibrationStation.clsSystem.Measurement
+
+Partial Public Class frmMain
+	Inherits System.Windows.Forms.Form
+
+#Region " Windows Form Designer generated code "
+
+#End Region
+
+End Class
