@@ -27,6 +27,19 @@ Public MustInherit Class BaseCommunication
     Protected Const SUBS As Char = Chr(&H1AS)
     Protected Const COMMA As Char = Chr(&H2CS)
 
+    ''' <summary>
+    ''' Result codes of one command exchange (MakeCmdStrAndSendCmdStr, SendCommand).
+    ''' </summary>
+    Public Enum EnumErrorCode
+        ERROR_SUCCESS = 0
+        ERROR_TIMEOUT = -1
+        ERROR_CHECKSUM = -2
+        ERROR_NAK = -3
+        ERROR_HEADER = -4
+        ERROR_RESPONSE = -5
+        ERROR_FAIL = -9
+    End Enum
+
     'シリアル通信用変数
     Private m_Serial As System.IO.Ports.SerialPort
     ''' <summary>

@@ -27,6 +27,14 @@ Public MustInherit Class BaseDevice
         CommunicationError = 12
         ClearLogs = 13
         Discharge = 14
+        BumpProcess = 15
+        BumpEnd = 16
+        Timeout = 17
+        CalibrationProcess = 18
+        CalibrationInterrupt = 19
+        CalibrationEnd = 20
+        GasOn = 21
+        CalibrationStandbyFail = 22
     End Enum
 
 #Region "device parameters"

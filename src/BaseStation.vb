@@ -138,6 +138,7 @@ Public MustInherit Class BaseStation : Inherits BaseCommunication
         [BLINK_GREEN]
         [BLINK_RED]
         [BLINK_ORANGE]
+        [OFF_TIMEOUT]
     End Enum
 
 #Region "Member variables"

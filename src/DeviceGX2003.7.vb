@@ -32,18 +32,18 @@ Partial Public Class DeviceGX2003
                 NewEventNo = CInt(MaxEventNo)
             End If
             ' Each pass fetches one block. The first request sends an empty body and later ones
-            ' send CTL_ACK to ask for the next block. The read stops only when a reply ends in
-            ' CTL_EOT. Chr(23) goes where single-reply commands pass CTL_EOT.
+            ' send ACK to ask for the next block. The read stops only when a reply ends in
+            ' EOT. Chr(23) goes where single-reply commands pass EOT.
             Do
                 iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, Chr(23), Receive, 10)
-                If iRet <> GRD_SUCCESS Then
+                If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                     FailureEventRead = iRet
                     Exit Function
                 End If
-                ' A reply with CTL_ACK at offset 10 holds no records. Otherwise the records run
+                ' A reply with ACK at offset 10 holds no records. Otherwise the records run
                 ' from offset 25 up to the 4-character trailer. For example, a 60-character reply
                 ' gives 31 characters of records.
-                If Receive.Substring(10, 1) = CTL_ACK Then
+                If Receive.Substring(10, 1) = ACK Then
                     SubBody = ""
                 Else
                     SubBody = Receive.Substring(25, Receive.Length - 25 - 4)
@@ -116,8 +116,8 @@ Partial Public Class DeviceGX2003
                             End If
                     End Select
                 Loop
-                If Right(Receive, 1) = CTL_EOT Then Exit Do
-                Send = CTL_ACK
+                If Right(Receive, 1) = EOT Then Exit Do
+                Send = ACK
             Loop
         Catch ex As Exception
             FailureEventRead = -9
@@ -148,11 +148,11 @@ Partial Public Class DeviceGX2003
             End If
             Do
                 iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, Chr(23), Receive, 10)
-                If iRet <> GRD_SUCCESS Then
+                If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                     PowerOnOffEventRead = iRet
                     Exit Function
                 End If
-                If Receive.Substring(10, 1) = CTL_ACK Then
+                If Receive.Substring(10, 1) = ACK Then
                     SubBody = ""
                 Else
                     SubBody = Receive.Substring(25, Receive.Length - 25 - 4)
@@ -204,8 +204,8 @@ Partial Public Class DeviceGX2003
                         NewEventNo += 1
                     End If
                 Loop
-                If Right(Receive, 1) = CTL_EOT Then Exit Do
-                Send = CTL_ACK
+                If Right(Receive, 1) = EOT Then Exit Do
+                Send = ACK
             Loop
         Catch ex As Exception
             PowerOnOffEventRead = -9
@@ -221,14 +221,14 @@ Partial Public Class DeviceGX2003
             Dim Flag As String = "R"
             Dim Send As String = "", Receive As String = ""
             Dim iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 FlowValueConfirmRead = iRet
                 Exit Function
             End If
             ' Three characters at offset 10. Read is reset to 0 first, so a failed call leaves 0.
             m_FlowValueConfirm.Read = CInt(Receive.Substring(10, 3).Trim)
-            FlowValueConfirmRead = GRD_SUCCESS
+            FlowValueConfirmRead = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             FlowValueConfirmRead = -9
         End Try
@@ -243,16 +243,16 @@ Partial Public Class DeviceGX2003
             Dim Flag As String = "R"
             Dim Send As String = "", Receive As String = ""
             Dim iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 LCDContrastRead = iRet
                 Exit Function
             End If
-            If Receive.Substring(10, 1) <> CTL_ACK Then
-                ' Two hex digits, so "1F" gives 31. A reply with CTL_ACK leaves the value at 0.
+            If Receive.Substring(10, 1) <> ACK Then
+                ' Two hex digits, so "1F" gives 31. A reply with ACK leaves the value at 0.
                 m_LCDContrast.Read = CInt("&H" & Receive.Substring(10, 2).Trim)
             End If
-            LCDContrastRead = GRD_SUCCESS
+            LCDContrastRead = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             LCDContrastRead = -9
         End Try
@@ -269,14 +269,14 @@ Partial Public Class DeviceGX2003
             Dim Send As String = Hex(contrast).PadLeft(2, "0"c)
             Dim Receive As String = ""
             Dim iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 LCDContrastWrite = iRet
                 Exit Function
             End If
             ' The value the device echoes back, parsed as hex.
             m_LCDContrast.Write = CInt("&H" & Receive.Substring(10, 2).Trim)
-            LCDContrastWrite = GRD_SUCCESS
+            LCDContrastWrite = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             LCDContrastWrite = -9
         End Try
@@ -307,12 +307,12 @@ Partial Public Class DeviceGX2003
                 End If
                 Insert = ","
             Next i : Send += Insert + Send2
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 GasCalibrationWrite2 = iRet
                 Exit Function
             End If
-            GasCalibrationWrite2 = GRD_SUCCESS
+            GasCalibrationWrite2 = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             GasCalibrationWrite2 = -9
         End Try
@@ -327,8 +327,8 @@ Partial Public Class DeviceGX2003
             Dim Flag As String = "C"
             Dim Send As String = "", Receive As String = ""
             Dim iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 GasCalibrationCheck2 = iRet
                 Exit Function
             End If
@@ -338,7 +338,7 @@ Partial Public Class DeviceGX2003
                 ' negation of OneZero2Bool for that character.
                 m_GasCalibration.Write.SensorIsOK(SensorIndex - 1) = Not g_ClsStringHandler.OneZero2Bool(Receive.Substring(10 + (SensorIndex - 1) * 1, 1))
             Next SensorIndex
-            GasCalibrationCheck2 = GRD_SUCCESS
+            GasCalibrationCheck2 = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             GasCalibrationCheck2 = -9
         End Try
@@ -353,8 +353,8 @@ Partial Public Class DeviceGX2003
             Dim Send As String = ""
             Dim Receive As String = ""
             Dim i As Integer, iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 LastCalibrationHistoryRead = iRet
                 Exit Function
             End If
@@ -430,8 +430,8 @@ Partial Public Class DeviceGX2003
             Dim Send As String = ""
             Dim Receive As String = ""
             Dim i As Integer, iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 LastCalibrationRead = iRet
                 Exit Function
             End If
@@ -451,7 +451,7 @@ Partial Public Class DeviceGX2003
                     m_LastCalibration.Read.After(i - 1) = SubBody.Substring(17, 5).Trim
                 End If
             Next i
-            LastCalibrationRead = GRD_SUCCESS
+            LastCalibrationRead = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             LastCalibrationRead = -9
         End Try
@@ -474,8 +474,8 @@ Partial Public Class DeviceGX2003
             Dim Send As String = ""
             Dim Receive As String = ""
             Dim i As Integer, iRet As Integer
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 AllGasDataRead = iRet
                 Exit Function
             End If
@@ -507,7 +507,7 @@ Partial Public Class DeviceGX2003
                 m_AllGasData.Write.FullScale(i - 1) = m_AllGasData.Read.FullScale(i - 1)
                 m_AllGasData.Write.Degit(i - 1) = m_AllGasData.Read.Degit(i - 1)
             Next i
-            AllGasDataRead = GRD_SUCCESS
+            AllGasDataRead = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             AllGasDataRead = -9
         End Try
@@ -538,8 +538,8 @@ Partial Public Class DeviceGX2003
                 Send += unit(i).PadRight(4)
                 Insert = ","
             Next i
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 AllGasDataWrite = iRet
                 Exit Function
             End If
@@ -564,7 +564,7 @@ Partial Public Class DeviceGX2003
                     m_AllGasData.Write.Degit(i - 1) = SubBody.Substring(9, 5).Trim
                 End If
             Next i
-            AllGasDataWrite = GRD_SUCCESS
+            AllGasDataWrite = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             AllGasDataWrite = -9
         End Try
@@ -580,12 +580,12 @@ Partial Public Class DeviceGX2003
             Dim Receive As String = ""
             Dim iRet As Integer
             ' The result shows only that the exchange succeeded; the reply body is not checked.
-            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, CTL_EOT, Receive, 10)
-            If iRet <> GRD_SUCCESS Then
+            iRet = MakeCmdStrAndSendCmdStr(Head, Flag, Send, EOT, Receive, 10)
+            If iRet <> EnumErrorCode.ERROR_SUCCESS Then
                 FlushMemoryDataUpdate = iRet
                 Exit Function
             End If
-            FlushMemoryDataUpdate = GRD_SUCCESS
+            FlushMemoryDataUpdate = EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
             FlushMemoryDataUpdate = -9
         End Try

@@ -25,7 +25,7 @@ Partial Public Class DeviceGX2003
 
             ' A lone ACK at the data position means the unit sent no flags, so the flags stay
             ' False.
-            If resDat.Substring(10, 1) <> gcACK Then
+            If resDat.Substring(10, 1) <> ACK Then
                 For i As Integer = 1 To SensorCmdCount Step 1
                     Dim str1 As String = resDat.Substring(10 + ((i - 1) * 1), 1).Trim
                     m_ZeroChase.Read.Sensor(i - 1) = g_ClsStringHandler.OneZero2Bool(str1)
@@ -210,7 +210,7 @@ Partial Public Class DeviceGX2003
             If ret <> 0 Then
                 Return ret
             End If
-            If resDat.Substring(10, 1) <> gcACK Then
+            If resDat.Substring(10, 1) <> ACK Then
                 m_OxyAlarmType.Read = CInt(resDat.Substring(10, 1).Trim)
             End If
             Return 0

@@ -1,6 +1,11 @@
 Partial Public Class DeviceGX2003
     Inherits BaseDevice
 
+    ' Sub commands of a frame: read, write and check (poll of a running operation).
+    Private Const WorkIndicator_Read As String = "R"
+    Private Const WorkIndicator_Write As String = "W"
+    Private Const WorkIndicator_Check As String = "C"
+
     ''' <summary>
     ''' Five sensors are used; commands carry five per-sensor fields, and m_Sensor is sized from the
     ''' command count.
@@ -45,7 +50,7 @@ Partial Public Class DeviceGX2003
         ' checksum and the end string. With a two-letter command, the first ten characters (STX,
         ' "01", "03", "SZ", ",", "W", ",") form the header that the reply must echo, and reply
         ' data starts at index 10.
-        CmdStr = Chr(STX) & hexAddress & hexCradle & cmd & "," & subcmd & "," & data & Chr(ETX)
+        CmdStr = STX & hexAddress & hexCradle & cmd & "," & subcmd & "," & data & ETX
         CmdStr = CmdStr & CalculateSum(CmdStr) & endStr
         Dim count As Integer = 1
         '// Rx
@@ -56,13 +61,13 @@ Partial Public Class DeviceGX2003
             If count > g_Setting.MaxRetry Then
                 Dim tmpStr As String = "Command " & cmd & " "
                 Select Case RetCode
-                    Case ErrorCode.ERROR_TIMEOUT
+                    Case EnumErrorCode.ERROR_TIMEOUT
                         tmpStr &= "Timeout error"
-                    Case ErrorCode.ERROR_CHECKSUM
+                    Case EnumErrorCode.ERROR_CHECKSUM
                         tmpStr &= "Check sum error"
-                    Case ErrorCode.ERROR_NAK
+                    Case EnumErrorCode.ERROR_NAK
                         tmpStr &= "Response error"
-                    Case ErrorCode.ERROR_HEADER
+                    Case EnumErrorCode.ERROR_HEADER
                         tmpStr &= "Header error"
                     Case Else
                         tmpStr &= "COM error"
@@ -82,13 +87,13 @@ Partial Public Class DeviceGX2003
 
             '// Set RS232 Port Signal to Off
             g_MainForm.SetPortSignal = False
-            If RetCode = ErrorCode.ERROR_TIMEOUT Then
+            If RetCode = EnumErrorCode.ERROR_TIMEOUT Then
 
                 ' On a timeout of a configuration write (SZ, S2, XC or UX with sub command W), the
                 ' same data is sent once more with sub command C within the same attempt.
                 If subcmd = "W" And (cmd = "SZ" Or cmd = "S2" Or cmd = "XC" Or _
                                      cmd = "UX") Then
-                    CmdStr = Chr(STX) & hexAddress & hexCradle & cmd & ",C," & data & Chr(ETX)
+                    CmdStr = STX & hexAddress & hexCradle & cmd & ",C," & data & ETX
                     CmdStr = CmdStr & CalculateSum(CmdStr) & endStr
                     g_MainForm.WriteLogList(2, "#" & hexCradle & " [ " & cmd & " C (" & count & ") ]")
                     g_LastCommand = cmd & ",C"
@@ -97,7 +102,7 @@ Partial Public Class DeviceGX2003
                     RetCode = SendCommand(CmdStr, retStr)
                     '// Set RS232 Port Signal to Off
                     g_MainForm.SetPortSignal = False
-                    If RetCode = ErrorCode.ERROR_TIMEOUT Then
+                    If RetCode = EnumErrorCode.ERROR_TIMEOUT Then
                         Dim tmpStr As String
                         tmpStr = "Command " & cmd & " " & "Timeout error"
                         g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, tmpStr)
@@ -106,12 +111,12 @@ Partial Public Class DeviceGX2003
                         count = g_Setting.MaxRetry
                     Else
                         '// SubCommand C 可能會有 0x1A 的回應
-                        If retStr.Substring(chkPos, 1) = Chr(SUB_) Then
+                        If retStr.Substring(chkPos, 1) = SUBS Then
                             ' A 0x1A reply to sub command C counts as success. The reply is
                             ' returned at once with ACK in place of the 0x1A, and the header and
                             ' checksum checks below are not applied to it.
-                            retStr = retStr.Substring(1, chkPos - 1) & Chr(ACK) & retStr.Substring(chkPos + 1)
-                            RetCode = ErrorCode.ERROR_SUCCESS
+                            retStr = retStr.Substring(1, chkPos - 1) & ACK & retStr.Substring(chkPos + 1)
+                            RetCode = EnumErrorCode.ERROR_SUCCESS
                             Return RetCode
                         Else
                             RetCode = -1
@@ -125,47 +130,47 @@ Partial Public Class DeviceGX2003
 
             End If
 
-            If RetCode = ErrorCode.ERROR_SUCCESS Then
+            If RetCode = EnumErrorCode.ERROR_SUCCESS Then
                 If retStr.Length < 10 Then
-                    RetCode = ErrorCode.ERROR_HEADER
+                    RetCode = EnumErrorCode.ERROR_HEADER
                 End If
-                If retStr.Substring(0, 1) <> Chr(STX) Then
-                    RetCode = ErrorCode.ERROR_HEADER
+                If retStr.Substring(0, 1) <> STX Then
+                    RetCode = EnumErrorCode.ERROR_HEADER
                 End If
                 ' The echoed header is compared with the last frame sent; after the C path, that
                 ' is the C frame.
                 If retStr.Substring(0, 10) <> CmdStr.Substring(0, 10) Then
-                    RetCode = ErrorCode.ERROR_HEADER
+                    RetCode = EnumErrorCode.ERROR_HEADER
                 End If
             End If
 
             '// 檢查 ASCII Check Sum
-            If RetCode = ErrorCode.ERROR_SUCCESS Then
+            If RetCode = EnumErrorCode.ERROR_SUCCESS Then
                 If ChechSum(retStr) = False Then
-                    RetCode = ErrorCode.ERROR_CHECKSUM
+                    RetCode = EnumErrorCode.ERROR_CHECKSUM
                 End If
             End If
 
             '// 檢查帶有 0x15 or 0x1A 的回應
-            If RetCode = ErrorCode.ERROR_SUCCESS Then
-                If retStr.Substring(chkPos, 1) = Chr(NAK) Then
-                    RetCode = ErrorCode.ERROR_NAK
+            If RetCode = EnumErrorCode.ERROR_SUCCESS Then
+                If retStr.Substring(chkPos, 1) = NAK Then
+                    RetCode = EnumErrorCode.ERROR_NAK
                 End If
-                If retStr.Substring(chkPos, 1) = Chr(SUB_) Then
-                    RetCode = ErrorCode.ERROR_RESPONSE
+                If retStr.Substring(chkPos, 1) = SUBS Then
+                    RetCode = EnumErrorCode.ERROR_RESPONSE
                 End If
             End If
             '// 印出失敗理由
             g_MainForm.WriteLogList(2, "#" & hexCradle & " [ " & cmd & " " & subcmd & " (" & count & ") -> " & RetCode & " ]")
             ' ERROR_RESPONSE (0x1A at chkPos) is returned without retrying. Timeout, header,
             ' checksum, NAK and other failures go round the loop again.
-            If RetCode = ErrorCode.ERROR_SUCCESS Or RetCode = ErrorCode.ERROR_RESPONSE Then
+            If RetCode = EnumErrorCode.ERROR_SUCCESS Or RetCode = EnumErrorCode.ERROR_RESPONSE Then
                 Return RetCode
             End If
 
             ' CmdStr is rebuilt on every pass because the C path replaces it, so the next attempt
             ' goes out with the caller's sub command again.
-            CmdStr = Chr(STX) & hexAddress & hexCradle & cmd & "," & subcmd & "," & data & Chr(ETX)
+            CmdStr = STX & hexAddress & hexCradle & cmd & "," & subcmd & "," & data & ETX
             CmdStr = CmdStr & CalculateSum(CmdStr) & endStr
 
             count += 1
@@ -176,7 +181,7 @@ Partial Public Class DeviceGX2003
     Private Function ChechSum(ByVal cmdStr As String) As Boolean
         Dim tmpCmdStr, tmpCheckSum As String
         '// 取出 Command String
-        tmpCmdStr = cmdStr.Substring(0, InStr(cmdStr, Chr(ETX)))
+        tmpCmdStr = cmdStr.Substring(0, InStr(cmdStr, ETX))
 
         '// 取出 Check Sum
         tmpCheckSum = cmdStr.Substring(cmdStr.Length - 3, 2)
@@ -203,8 +208,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             For Index = 1 To SensorCmdCount
@@ -219,9 +224,9 @@ Partial Public Class DeviceGX2003
                 End If
             Next
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -242,14 +247,14 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -268,8 +273,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             For Index = 1 To SensorCmdCount
@@ -279,9 +284,9 @@ Partial Public Class DeviceGX2003
                     Not g_ClsStringHandler.OneZero2Bool(retStr.Substring(10 + (Index - 1) * 1, 1))
             Next
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -300,13 +305,13 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             ' When the first data character is ACK, no values follow, and SensorValue stays all
             ' zero from the ReDim rather than -1.
-            If retStr.Substring(10, 1) <> Chr(ACK) Then
+            If retStr.Substring(10, 1) <> ACK Then
                 For Index = 1 To SensorCmdCount
                     tmpStr = retStr.Substring(10 + (Index - 1) * 5, 4).Trim()
                     If tmpStr = "****" Then
@@ -317,9 +322,9 @@ Partial Public Class DeviceGX2003
                 Next
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -346,8 +351,8 @@ Partial Public Class DeviceGX2003
 
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             For Index = 1 To SensorCmdCount
@@ -357,9 +362,9 @@ Partial Public Class DeviceGX2003
                     Not g_ClsStringHandler.OneZero2Bool(retStr.Substring(10 + (Index - 1) * 1, 1))
             Next
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -379,8 +384,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
 
@@ -392,9 +397,9 @@ Partial Public Class DeviceGX2003
                 m_SerialNumber.Read = retStr.Substring(10, 12).Trim
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -420,24 +425,24 @@ Partial Public Class DeviceGX2003
             ' repeated until the device echoes the padded value; with MaxRetry 3, up to 4 writes
             ' are made before ERROR_RESPONSE.
             Do
-                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-                If RetCode <> ErrorCode.ERROR_SUCCESS Then
+                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+                If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                     Return RetCode
                 End If
                 If data = retStr.Substring(10, data.Length) Then
                     Exit Do
                 End If
                 If count > g_Setting.MaxRetry Then
-                    Return ErrorCode.ERROR_RESPONSE
+                    Return EnumErrorCode.ERROR_RESPONSE
                 End If
                 count += 1
             Loop
 
             m_SerialNumber.Write = retStr.Substring(10, 12).Trim
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -457,22 +462,22 @@ Partial Public Class DeviceGX2003
             data = type
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
 
             ' ACK as the first data character means no number is stored. "" is used for that here,
             ' unlike the "*" of SerialNumberRead.
-            If retStr.Substring(10, 1) <> Chr(ACK) Then
+            If retStr.Substring(10, 1) <> ACK Then
                 m_TemporarySerialNumber.Read = retStr.Substring(10, 12).Trim
             Else
                 m_TemporarySerialNumber.Read = ""
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -494,23 +499,23 @@ Partial Public Class DeviceGX2003
             count = 1
 
             Do
-                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-                If RetCode <> ErrorCode.ERROR_SUCCESS Then
+                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+                If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                     Return RetCode
                 End If
                 If data = retStr.Substring(10, data.Length) Then
                     Exit Do
                 End If
                 If count > g_Setting.MaxRetry Then
-                    Return ErrorCode.ERROR_RESPONSE
+                    Return EnumErrorCode.ERROR_RESPONSE
                 End If
                 count += 1
             Loop
 
             m_TemporarySerialNumber.Write = retStr.Substring(10, 12).Trim
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -530,8 +535,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
 
@@ -543,9 +548,9 @@ Partial Public Class DeviceGX2003
                 m_StationID.Read = retStr.Substring(10, 10).Trim
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -566,8 +571,8 @@ Partial Public Class DeviceGX2003
 
             count = 1
             Do
-                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-                If RetCode <> ErrorCode.ERROR_SUCCESS Then
+                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+                If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                     Return RetCode
                 End If
                 ' The write is repeated until the 10-character padded ID is echoed, up to MaxRetry
@@ -576,14 +581,14 @@ Partial Public Class DeviceGX2003
                     Exit Do
                 End If
                 If count > g_Setting.MaxRetry Then
-                    Return ErrorCode.ERROR_RESPONSE
+                    Return EnumErrorCode.ERROR_RESPONSE
                 End If
                 count += 1
             Loop
             m_StationID.Write = retStr.Substring(10, 10).Trim
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -602,8 +607,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
 
@@ -613,11 +618,11 @@ Partial Public Class DeviceGX2003
                 m_UserID.Read = retStr.Substring(10, 10).Trim
             End If
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
 
 
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -638,24 +643,24 @@ Partial Public Class DeviceGX2003
 
             count = 1
             Do
-                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-                If RetCode <> ErrorCode.ERROR_SUCCESS Then
+                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+                If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                     Return RetCode
                 End If
                 If data = retStr.Substring(10, data.Length) Then
                     Exit Do
                 End If
                 If count > g_Setting.MaxRetry Then
-                    Return ErrorCode.ERROR_RESPONSE
+                    Return EnumErrorCode.ERROR_RESPONSE
                 End If
                 count += 1
             Loop
 
             m_UserID.Write = retStr.Substring(10, 10).Trim
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -675,8 +680,8 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             ' The combination is one letter counted from "A": "A" gives 1, and "E" gives 5, binary
@@ -693,9 +698,9 @@ Partial Public Class DeviceGX2003
                 End If
             Next
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -726,8 +731,8 @@ Partial Public Class DeviceGX2003
             count = 1
 
             Do
-                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-                If RetCode <> ErrorCode.ERROR_SUCCESS Then
+                RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+                If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                     Return RetCode
                 End If
                 ' The write is repeated until the device echoes the letter, up to MaxRetry + 1
@@ -736,7 +741,7 @@ Partial Public Class DeviceGX2003
                     Exit Do
                 End If
                 If count > g_Setting.MaxRetry Then
-                    Return ErrorCode.ERROR_RESPONSE
+                    Return EnumErrorCode.ERROR_RESPONSE
                 End If
                 count += 1
             Loop
@@ -751,9 +756,9 @@ Partial Public Class DeviceGX2003
                     m_GasCombination.Read.Sensor(Index - 1) = g_ClsStringHandler.OneZero2Bool(tmpStr.Substring(tmpStr.Length - Index, 1))
                 End If
             Next
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
 
     End Function
@@ -774,16 +779,16 @@ Partial Public Class DeviceGX2003
             data = ""
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             Dim tmpStr As String = retStr.Substring(10, 12)
             m_DateTime.Read = yyMMddHHmmss2DateTime(tmpStr)
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 
@@ -804,16 +809,16 @@ Partial Public Class DeviceGX2003
             data = Format(dateTimeData, "yyMMddHHmmss")
             retStr = ""
 
-            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, Chr(EOT), retStr, 10)
-            If RetCode <> ErrorCode.ERROR_SUCCESS Then
+            RetCode = MakeCmdStrAndSendCmdStr(cmd, subCmd, data, EOT, retStr, 10)
+            If RetCode <> EnumErrorCode.ERROR_SUCCESS Then
                 Return RetCode
             End If
             Dim tmpStr As String = retStr.Substring(10, 12)
             m_DateTime.Write = yyMMddHHmmss2DateTime(tmpStr)
 
-            Return ErrorCode.ERROR_SUCCESS
+            Return EnumErrorCode.ERROR_SUCCESS
         Catch ex As Exception
-            Return ErrorCode.ERROR_FAIL
+            Return EnumErrorCode.ERROR_FAIL
         End Try
     End Function
 

@@ -239,7 +239,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -268,7 +268,7 @@ Public Class DeviceGX2009
 
             Dim cntTry As Integer = 1
             Do
-                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
                 If ret <> 0 Then
                     Return ret
@@ -298,7 +298,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = CStr(type)
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -322,7 +322,7 @@ Public Class DeviceGX2009
 
             Dim cntTry As Integer = 1
             Do
-                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
                 If ret <> 0 Then
                     Return ret
@@ -354,7 +354,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -381,7 +381,7 @@ Public Class DeviceGX2009
 
             Dim cntTry As Integer = 1
             Do
-                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
                 If ret <> 0 Then
                     Return ret
@@ -413,7 +413,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -438,7 +438,7 @@ Public Class DeviceGX2009
 
             Dim cntTry As Integer = 1
             Do
-                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
                 If ret <> 0 Then
                     Return ret
@@ -472,7 +472,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -499,7 +499,7 @@ Public Class DeviceGX2009
 
             Dim cntTry As Integer = 1
             Do
-                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+                ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
                 If ret <> 0 Then
                     Return ret
@@ -554,7 +554,7 @@ Public Class DeviceGX2009
                     ' The offset is sent as 6 decimal digits, not hex, because the reply must echo
                     ' 6 data characters. For example, offset 1024 is sent as "001024".
                     RBIN = Strings.Right("00" & "0000" & CStr(cnt), 6)
-                    ret = SendStrReceiveBin(cmd, subcmd, RBIN, CHR_EOT, RetBin)
+                    ret = SendStrReceiveBin(cmd, subcmd, RBIN, EOT, RetBin)
 
                     If ret <> 0 Then
                         Return ret
@@ -633,7 +633,7 @@ Public Class DeviceGX2009
             Next i
 
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -679,7 +679,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -708,7 +708,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -740,7 +740,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -764,7 +764,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -796,7 +796,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -820,7 +820,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -852,7 +852,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -881,7 +881,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -914,7 +914,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "W"
             Dim data As String = CStr(dat)
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -934,7 +934,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -958,7 +958,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -986,7 +986,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1010,7 +1010,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1037,7 +1037,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1060,7 +1060,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1087,7 +1087,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1110,7 +1110,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1146,7 +1146,7 @@ Public Class DeviceGX2009
             subcmd = "R"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -1241,7 +1241,7 @@ Public Class DeviceGX2009
 
         Dim cntTry As Integer = 1
         Do
-            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            ret = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If
@@ -1306,7 +1306,7 @@ Public Class DeviceGX2009
             Dim subcmd As String = "R"
             Dim data As String = ""
             Dim RetBin As String = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
 
             If ret <> 0 Then
                 Return ret
@@ -1407,7 +1407,7 @@ Public Class DeviceGX2009
             subcmd = "W"
             data = ""
             RetBin = ""
-            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, CHR_EOT, RetBin, 10)
+            Dim ret As Integer = Me.MakeCmdStrAndSendCmdStr(cmd, subcmd, data, EOT, RetBin, 10)
             If ret <> 0 Then
                 Return ret
             End If

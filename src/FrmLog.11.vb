@@ -8,11 +8,6 @@ Partial Public Class frmLog
 
 #Region " Windows フォーム デザイナで生成されたコード "
 
-    ''' <summary>
-    ''' This value also sets the date literal length, the number of blank sensor cells per row and
-    ''' the left print margin, so changing it changes all of them.
-    ''' </summary>
-    Private Const LVM_HISTORY_LOGNO_COL As Int32 = 10
 #End Region
 
     '--------------------------------------------------------------------------------

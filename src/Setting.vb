@@ -1122,7 +1122,7 @@ Public Class Setting
             ' skip this check.
             If Right(Value, 4).ToUpper <> ".MDB" Then
                 errStr = g_ClsAppMessage.GetMessage("Message000")
-                Err.Raise(ErrNum.PropertyError, , errStr)
+                Err.Raise(vbObjectError + 513, , errStr)
             End If
             Me.m_DataLocation = Value
             RaiseEvent ValueChanged()

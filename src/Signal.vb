@@ -12,7 +12,7 @@ Partial Public Class Signal
     Private m_Signal As EnumSignal = EnumSignal.OFF
     Private m_FrameWidth As Short = 1
 
-    Public Property Signals() As EnumSignal
+    Public Property Status() As EnumSignal
         Get
             Return m_Signal
         End Get

@@ -474,7 +474,7 @@ Partial Public Class frmConfig
                     ' Every other sensor needs Concentration at or above 1stAlarm, unless isHC
                     ' gives hcPPM and FullScale is 100. For example, 1stAlarm 20 with
                     ' Concentration 15 is rejected.
-                    If g_ClsConvertUnit.isHC(sensor, unit) = eHC.hcPPM AndAlso CInt(tmpRow("FullScale")) = 100 Then
+                    If g_ClsConvertUnit.isHC(sensor, unit) = 2 AndAlso CInt(tmpRow("FullScale")) = 100 Then
                         'Skip
                     Else
                         If (tmpRow("1stAlarm") IsNot DBNull.Value) Then

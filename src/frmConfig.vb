@@ -2,7 +2,6 @@ Imports CStationUtil.BasicFunction
 Imports CalibrationStation.Utilities
 Imports CalibrationStation.CalibrationTable
 Imports CalibrationStation.GeneralSysInfo
-Imports CalibrationStation.frmMain
 Imports CalibrationStation.Execute
 
 Partial Public Class frmConfig

@@ -221,7 +221,7 @@ Public Class frmCylinder
 
             ' Each click inverts the flag stored for the clicked column in the current sorter, so
             ' repeated clicks alternate the direction.
-            sender.ListViewItemSorter = m_Comp.Sorter(e.Column, Not CType(sender.ListViewItemSorter, General.Comparer).Columns(e.Column))
+            sender.ListViewItemSorter = m_Comp.Sorter(e.Column, Not CType(sender.ListViewItemSorter, General.Comparer)(e.Column))
             sender.Sort()
             sender.EndUpdate()
         Catch ex As Exception

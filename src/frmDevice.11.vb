@@ -393,11 +393,6 @@ Partial Public Class frmDevice
 
 #Region "Passwd Area"
 
-    Private Sub txtUserPasswd_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUserPasswd.TextChanged
-        m_IsModify = True
-
-    End Sub
-
     Private Sub txtUserPasswd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtUserPasswd.Validating
         Dim msg As String
 

@@ -21,7 +21,7 @@ Partial Public Class frmDevice
         Font = g_Setting.Font
 
         '*** View Logs
-        btnViewLogs.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\MainLog.gif")
+        btnViewLogs.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\MainLog.gif").Replace("\", "/"))
 
         ' The pages are re-added so Parameter Setting always comes before Sensor Setting.
         tabInstrument.TabPages.Clear()

@@ -6,7 +6,6 @@ Imports CalibrationStation.General
 Partial Public Class frmDevice
     Inherits System.Windows.Forms.Form
 
-    Private Property m_DtbSensorSetting As DataTable
 
     ''' <summary>
     ''' Validates the settings, asks for confirmation and starts the save. Memo-only edits go to the

@@ -1047,12 +1047,12 @@ Partial Public Class frmDevice
                 For iBitNum = 0 To dev.SensorCount - 1
                     With dev.AllGasData
                         If .Read.GasName(iBitNum) <> "" Then
-                            dev(iBitNum) = .Read.GasName(iBitNum) & "(" & .Read.Unit(iBitNum) & ")"
+                            dev.Sensor(iBitNum) = .Read.GasName(iBitNum) & "(" & .Read.Unit(iBitNum) & ")"
                         Else
-                            dev(iBitNum) = ""
+                            dev.Sensor(iBitNum) = ""
                         End If
                     End With
-                    If dev(iBitNum) <> "" Then
+                    If dev.Sensor(iBitNum) <> "" Then
                         sSQL = "SELECT ID"
                         sSQL &= " FROM M_SENSOR"
 

@@ -65,7 +65,7 @@ Partial Public Class frmLog
 		Dim bType As Boolean
 		' Exit here happens before the Try, so the Finally does not re-enable polling when
 		' disabling it failed.
-		If g_MainForm.PollingEnable(False) <> EnumStatus.UNERROR Then
+		If g_MainForm.PollingEnable(False) <> 0 Then
 			Exit Sub
 		End If
 		

@@ -32,12 +32,12 @@ Partial Public Class frmLog
         '--------------------------------
 
         'btnPrint用のBitmap
-        Me.btnPrint.Image = CType(New System.Drawing.Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif"), System.Drawing.Image)
-        Me.btnReport.Image = CType(New System.Drawing.Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif"), System.Drawing.Image)
+        Me.btnPrint.Image = CType(New System.Drawing.Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif").Replace("\", "/")), System.Drawing.Image)
+        Me.btnReport.Image = CType(New System.Drawing.Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnPrint.gif").Replace("\", "/")), System.Drawing.Image)
 
         'btnSave用のBitmap
-        Me.btnSave.Image = CType(New System.Drawing.Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnSave.gif"), System.Drawing.Image)
-		Me.btnClipBoard.Image = CType(New System.Drawing.Bitmap(System.Windows.Forms.Application.StartupPath & "\bmp\btnClipBoard.gif"), System.Drawing.Image)
+        Me.btnSave.Image = CType(New System.Drawing.Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnSave.gif").Replace("\", "/")), System.Drawing.Image)
+		Me.btnClipBoard.Image = CType(New System.Drawing.Bitmap((System.Windows.Forms.Application.StartupPath & "\bmp\btnClipBoard.gif").Replace("\", "/")), System.Drawing.Image)
 
         'Installs the icons
         Me.ilsHistory.Images.Clear()
@@ -128,9 +128,9 @@ Partial Public Class frmLog
             ' gives SERIAL_NO > STATION > type > month. Every UNION branch below must emit the
             ' same columns in the same order.
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.GX_LOG & " AS TYPE, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.ALARM & " AS TYPE, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.GX_LOG & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.ALARM & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_LOG_HEAD AS TH, T_DEVICE AS TD"
             ' Log headers with TYPE '1' are tagged GX_LOG, and the next branch tags TYPE '0' as
@@ -157,9 +157,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.FALCOM & " AS TYPE, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.INTERVAL & " AS TYPE, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.FALCOM & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TH.SAM_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.INTERVAL & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_LOG_HEAD AS TH, T_DEVICE AS TD"
             sqlstr = sqlstr & " WHERE TH.ID = TD.ID AND TD.SEND_NO = 0 AND TH.TYPE = '0'"
@@ -181,9 +181,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.GX_CAL & " AS TYPE, FORMAT(TC.CAL_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.CALIBRATION & " AS TYPE, FORMAT(TC.CAL_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TC.CAL_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.GX_CAL & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TC.CAL_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.CALIBRATION & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_CALLOG AS TC, T_DEVICE AS TD"
             sqlstr = sqlstr & " WHERE TC.ID = TD.ID AND TC.SEND_NO = TD.SEND_NO AND TC.CAL_NO > 0 AND TC.CAL_DATE_PC IS NULL"
@@ -206,9 +206,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.GX_CAL & " AS TYPE, FORMAT(TC.CAL_DATE_PC,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.CALIBRATION & " AS TYPE, FORMAT(TC.CAL_DATE_PC,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TC.CAL_DATE_PC,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.GX_CAL & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TC.CAL_DATE_PC,'yyyy/MM') AS DATE_GROUP, " & enumLogType.CALIBRATION & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_CALLOG AS TC, T_DEVICE AS TD"
             sqlstr = sqlstr & " WHERE TC.ID = TD.ID AND TC.SEND_NO = TD.SEND_NO AND TC.CAL_NO > 0 AND TC.CAL_DATE_PC IS NOT NULL"
@@ -230,9 +230,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.GX_TEST & " AS TYPE, FORMAT(TT.TEST_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.TEST & " AS TYPE, FORMAT(TT.TEST_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TT.TEST_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.GX_TEST & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TT.TEST_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.TEST & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_TESTLOG AS TT, T_DEVICE AS TD"
             sqlstr = sqlstr & " WHERE TT.ID = TD.ID AND TT.SEND_NO = TD.SEND_NO AND TT.TEST_NO > 0"
@@ -254,9 +254,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.GX_EVENT & " AS TYPE, FORMAT(TE.EVENT_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.EVNT & " AS TYPE, FORMAT(TE.EVENT_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TE.EVENT_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.GX_EVENT & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TE.EVENT_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.EVNT & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_EVENTLOG AS TE, T_DEVICE AS TD"
             sqlstr = sqlstr & " WHERE TE.ID = TD.ID AND TD.SEND_NO = 0 AND TE.TYPE = 1"
@@ -282,9 +282,9 @@ Partial Public Class frmLog
                 sqlstr = sqlstr & " TD.USER,"
             End If
             If Me.rdbType.Checked Then
-                sqlstr = sqlstr & " TD.MODEL, " & General.EnumDevice.NOTE & " AS TYPE, FORMAT(TD.LOAD_DATE,'yyyy/MM') AS DATE_GROUP"
+                sqlstr = sqlstr & " TD.MODEL, " & enumLogType.MEMO & " AS TYPE, FORMAT(TD.LOAD_DATE,'yyyy/MM') AS DATE_GROUP"
             Else
-                sqlstr = sqlstr & " TD.MODEL, FORMAT(TD.LOAD_DATE,'yyyy/MM') AS DATE_GROUP, " & General.EnumDevice.NOTE & " AS TYPE"
+                sqlstr = sqlstr & " TD.MODEL, FORMAT(TD.LOAD_DATE,'yyyy/MM') AS DATE_GROUP, " & enumLogType.MEMO & " AS TYPE"
             End If
             sqlstr = sqlstr & " FROM T_DEVICE AS TD"
             ' The memo group lists devices with a non-empty MEMO, filed under the month of
@@ -339,17 +339,17 @@ Partial Public Class frmLog
 						If fieldname = "TYPE" Then
 							type = strCaption
 							Select Case type
-							Case CStr(General.EnumDevice.FALCOM)
+							Case CStr(enumLogType.INTERVAL)
 								strCaption = g_ClsAppMessage.GetMessage("String061")
-							Case CStr(General.EnumDevice.GX_LOG)
+							Case CStr(enumLogType.ALARM)
 								strCaption = g_ClsAppMessage.GetMessage("String062")
-							Case CStr(General.EnumDevice.GX_CAL)
+							Case CStr(enumLogType.CALIBRATION)
 								strCaption = g_ClsAppMessage.GetMessage("String063")
-							Case CStr(General.EnumDevice.GX_TEST)
+							Case CStr(enumLogType.TEST)
 								strCaption = g_ClsAppMessage.GetMessage("String064")
-							Case CStr(General.EnumDevice.GX_EVENT)
+							Case CStr(enumLogType.EVNT)
 								strCaption = g_ClsAppMessage.GetMessage("String065")
-							Case CStr(General.EnumDevice.NOTE)
+							Case CStr(enumLogType.MEMO)
 								strCaption = g_ClsAppMessage.GetMessage("String066")
 							End Select
 						End If

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports CalibrationStation.General
-Imports CalibrationStation._CEnum
 Partial Public Class frmLog
 	Inherits System.Windows.Forms.Form
 	
@@ -29,7 +28,7 @@ Partial Public Class frmLog
 				oSelectedNode.Expand()
 
 			Else
-                Dim iCalibrationType As LogType
+                Dim iCalibrationType As enumLogType
                 If rdbType.Checked Then
                     ' Grouped by type, the type is the parent folder's name. For
                     ' "A\Calibration\Item", InStrRev gives 14, Substring(0, 13) gives
@@ -45,23 +44,23 @@ Partial Public Class frmLog
 				' The tree labels are matched against the same localized messages, so both must
 				' come from one message set.
 				Select Case strCalibrationType
-                    Case g_ClsAppMessage.GetMessage(msgName:="String061") : iCalibrationType = _CEnum.LogType.VERIFY
-                    Case g_ClsAppMessage.GetMessage(msgName:="String062") : iCalibrationType = _CEnum.LogType.CAL
-                    Case g_ClsAppMessage.GetMessage(msgName:="String063") : iCalibrationType = _CEnum.LogType.SELFT
-                    Case g_ClsAppMessage.GetMessage(msgName:="String064") : iCalibrationType = _CEnum.LogType.USER
-                    Case g_ClsAppMessage.GetMessage(msgName:="String065") : iCalibrationType = _CEnum.LogType.AUTOZERO
-                    Case g_ClsAppMessage.GetMessage(msgName:="String066") : iCalibrationType = _CEnum.LogType.CALFAIL
+                    Case g_ClsAppMessage.GetMessage(resStr:="String061") : iCalibrationType = enumLogType.INTERVAL
+                    Case g_ClsAppMessage.GetMessage(resStr:="String062") : iCalibrationType = enumLogType.ALARM
+                    Case g_ClsAppMessage.GetMessage(resStr:="String063") : iCalibrationType = enumLogType.CALIBRATION
+                    Case g_ClsAppMessage.GetMessage(resStr:="String064") : iCalibrationType = enumLogType.TEST
+                    Case g_ClsAppMessage.GetMessage(resStr:="String065") : iCalibrationType = enumLogType.EVNT
+                    Case g_ClsAppMessage.GetMessage(resStr:="String066") : iCalibrationType = enumLogType.MEMO
 				End Select
 				' Only verification and calibration records have a trend view; other types do
 				' nothing on double-click.
-				If (iCalibrationType <> _CEnum.LogType.VERIFY And iCalibrationType <> _CEnum.LogType.CAL) Then
+				If (iCalibrationType <> enumLogType.INTERVAL And iCalibrationType <> enumLogType.ALARM) Then
                     Exit Sub
                 End If
 				
 				If CInt(Me.lhdHeader.txtSampleCount.Text) = 0 Then
 					Dim strMessage As String
 
-                    strMessage = g_ClsAppMessage.GetMessage(msgName:="Message035")
+                    strMessage = g_ClsAppMessage.GetMessage(resStr:="Message035")
                     MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
 				End If
@@ -80,7 +79,7 @@ Partial Public Class frmLog
 				frmHistoryTrend.LogSamID = sender.SelectedItems(0).SubItems(LVM_HISTORY_LOGNO_COL).Text
 				frmHistoryTrend.LogModel = sender.SelectedItems(0).SubItems(4).Text
                 ' The trend form takes 0 for verification and 1 for calibration.
-                If iCalibrationType = _CEnum.LogType.VERIFY Then
+                If iCalibrationType = enumLogType.INTERVAL Then
                     frmHistoryTrend.LogType = 0
                 Else
                     frmHistoryTrend.LogType = 1
@@ -118,7 +117,7 @@ Partial Public Class frmLog
 		Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             Dim strMessage As String
-            strMessage = g_ClsAppMessage.GetMessage(msgName:="Message000")
+            strMessage = g_ClsAppMessage.GetMessage(resStr:="Message000")
             MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
@@ -156,7 +155,7 @@ Partial Public Class frmLog
                         strCalibrationType = strFullPath.Substring(InStrRev(strFullPath, "\"))
                     End If
 
-                    If strCalibrationType = g_ClsAppMessage.GetMessage(msgName:="String063") Or strCalibrationType = g_ClsAppMessage.GetMessage(msgName:="String064") Then
+                    If strCalibrationType = g_ClsAppMessage.GetMessage(resStr:="String063") Or strCalibrationType = g_ClsAppMessage.GetMessage(resStr:="String064") Then
                         Me.lvwHistory.SelectedItems(0).Selected = False
                     End If
                 End If
@@ -164,7 +163,7 @@ Partial Public Class frmLog
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             Dim strMessage As String
-            strMessage = g_ClsAppMessage.GetMessage(msgName:="Message000")
+            strMessage = g_ClsAppMessage.GetMessage(resStr:="Message000")
             MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub

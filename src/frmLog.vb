@@ -159,6 +159,10 @@ Partial Public Class frmLog
     ''' later constant to match.
     ''' </summary>
     Private Const LVM_HISTORY_ID_COL As Integer = 9
+    ''' <summary>
+    ''' This value also sets the date literal length, the number of blank sensor cells per row and
+    ''' the left print margin, so changing it changes all of them.
+    ''' </summary>
     Private Const LVM_HISTORY_LOGNO_COL As Integer = 10
 
     ' comparer object used for column sort in the list pane

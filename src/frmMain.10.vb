@@ -16,10 +16,10 @@ Partial Public Class frmMain
 
         Try
             Res = dev.FlushMemoryDataUpdate
-            If Res <> RTN_OK Then
+            If Res <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                 msg = g_ClsAppMessage.GetMessage("Message061")
-                g_MainForm.WriteLogList(Severity.ERR, msg)
-                Return RTN_ERR
+                g_MainForm.WriteLogList(AppLog.EnumLogMode.RELEASE, msg)
+                Return BaseCommunication.EnumErrorCode.ERROR_FAIL
             End If
 
 
@@ -34,23 +34,23 @@ Partial Public Class frmMain
                     Thread.Sleep(1000)
                 End If
 
-                Res = g_Stations.ItemFromAddress(STATION_ADDR).DeviceMemoryTransmitConfirmRead(dev.CradleChannel)
+                Res = g_Stations.ItemFromAddress(1).DeviceMemoryTransmitConfirmRead(dev.CradleChannel)
 
-                ' RTN_NOCHG means keep waiting, not failure.
-                If Res <> RTN_OK And Res <> RTN_NOCHG Then
+                ' BaseCommunication.EnumErrorCode.ERROR_TIMEOUT means keep waiting, not failure.
+                If Res <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS And Res <> BaseCommunication.EnumErrorCode.ERROR_TIMEOUT Then
                     msg = g_ClsAppMessage.GetMessage("Message061")
-                    g_MainForm.WriteLogList(Severity.ERR, msg)
-                    Return RTN_ERR_RESP
+                    g_MainForm.WriteLogList(AppLog.EnumLogMode.RELEASE, msg)
+                    Return General.EnumResult.COMMUNICATION_ERROR
                 End If
 
-                With g_Stations.ItemFromAddress(STATION_ADDR).DeviceMemoryTransmitConfirm
+                With g_Stations.ItemFromAddress(1).DeviceMemoryTransmitConfirm
                     If .Read = True Then
-                        Return RTN_OK
+                        Return BaseCommunication.EnumErrorCode.ERROR_SUCCESS
                     End If
                 End With
             End While
 
-            Return RTN_ERR
+            Return BaseCommunication.EnumErrorCode.ERROR_FAIL
 
         Catch ThreadEx As System.Threading.ThreadAbortException
             Throw ThreadEx
@@ -62,7 +62,7 @@ Partial Public Class frmMain
     End Function
     ''' <summary>
     ''' Polls pending devices until DevCnt reaches zero. DevCnt is ByRef so the caller sees what is
-    ''' left, and devices still pending at the timeout get RTN_ERR_TIMEOUT.
+    ''' left, and devices still pending at the timeout get General.EnumResult.TIMEOUT.
     ''' </summary>
     Private Function UpdateCheck(ByRef DevCnt As Integer) As Integer
 
@@ -77,19 +77,19 @@ Partial Public Class frmMain
             ' The limit is checked only between passes, and each pending device adds its own
             ' sleep, so a pass can run past ten minutes.
             If DateAndTime.Now >= EndTime Then
-                For Each dev In g_Stations.ItemFromAddress(STATION_ADDR).Devices
-                    If dev.err = RTN_OK And dev.booleanTmp = True Then dev.err = RTN_ERR_TIMEOUT
+                For Each dev In g_Stations.ItemFromAddress(1).Devices
+                    If dev.err = BaseCommunication.EnumErrorCode.ERROR_SUCCESS And dev.booleanTmp = True Then dev.err = General.EnumResult.TIMEOUT
                 Next
                 msg = g_ClsAppMessage.GetMessage("Message576")
-                WriteLogList(Severity.ERR, msg)
-                Return RTN_ERR
+                WriteLogList(AppLog.EnumLogMode.RELEASE, msg)
+                Return BaseCommunication.EnumErrorCode.ERROR_FAIL
             End If
 
-            For Each dev In g_Stations.ItemFromAddress(STATION_ADDR).Devices
+            For Each dev In g_Stations.ItemFromAddress(1).Devices
 
                 Try
 
-                    If dev.err = RTN_OK And dev.booleanTmp = True Then
+                    If dev.err = BaseCommunication.EnumErrorCode.ERROR_SUCCESS And dev.booleanTmp = True Then
 
                         If dev.Model = "GX-2001" Then
                             Thread.Sleep(30000)
@@ -97,19 +97,19 @@ Partial Public Class frmMain
                             Thread.Sleep(1000)
                         End If
 
-                        Res = g_Stations.ItemFromAddress(STATION_ADDR).DeviceMemoryTransmitConfirmRead(dev.CradleChannel)
+                        Res = g_Stations.ItemFromAddress(1).DeviceMemoryTransmitConfirmRead(dev.CradleChannel)
 
-                        If Res <> RTN_OK Then
+                        If Res <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                             msg = g_ClsAppMessage.GetMessage("Message061")
-                            WriteLogList(Severity.ERR, msg)
-                            dev.err = RTN_ERR_RESP
-                            ' The LNG_ERR number tells the handler below that this error is
-                            ' already logged, so err stays RTN_ERR_RESP rather than becoming
-                            ' RTN_ERR_CRITICAL.
-                            Err.Raise(LNG_ERR, , msg)
+                            WriteLogList(AppLog.EnumLogMode.RELEASE, msg)
+                            dev.err = General.EnumResult.COMMUNICATION_ERROR
+                            ' The vbObjectError + 513 number tells the handler below that this error is
+                            ' already logged, so err stays General.EnumResult.COMMUNICATION_ERROR rather than becoming
+                            ' General.EnumResult.SYSTEM_ERROR.
+                            Err.Raise(vbObjectError + 513, , msg)
                         End If
 
-                        With g_Stations.ItemFromAddress(STATION_ADDR).DeviceMemoryTransmitConfirm
+                        With g_Stations.ItemFromAddress(1).DeviceMemoryTransmitConfirm
                             If .Read = True Then
                                 dev.booleanTmp = False
                                 DevCnt -= 1
@@ -119,19 +119,19 @@ Partial Public Class frmMain
                     End If
 
                 Catch ex As Exception
-                    If Err.Number <> LNG_ERR Then
-                        dev.err = RTN_ERR_CRITICAL
+                    If Err.Number <> vbObjectError + 513 Then
+                        dev.err = General.EnumResult.SYSTEM_ERROR
                         dev.ErrDescription = "UpdateCheck() " & ex.Message
                     End If
                     ' Any failure also drops the device from the count, and its err is no longer
-                    ' RTN_OK, so later passes skip it.
+                    ' BaseCommunication.EnumErrorCode.ERROR_SUCCESS, so later passes skip it.
                     DevCnt -= 1
                 End Try
 
             Next
         End While
 
-        Return RTN_OK
+        Return BaseCommunication.EnumErrorCode.ERROR_SUCCESS
 
     End Function
 

@@ -108,13 +108,13 @@ Partial Public Class frmMain
                         End If
 
                         If l_Device.MiniFlow > l_Device.ADValue.Read.Ch7 Or l_Device.MaxFlow < l_Device.ADValue.Read.Ch7 Then
-                            Dim Cradle As Short = g_Stations.ItemFromAddress(1).Cradle(l_Device.CradleChannel - 1)
+                            Dim Cradle As Short = g_Stations.ItemFromAddress(1).CradleErrorCount(l_Device.CradleChannel - 1)
                             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, "Low Flow (" & l_Device.SerialNo & ") [" & Cradle & "] " & l_Device.MiniFlow & ">" & l_Device.ADValue.Read.Ch7)
                             ' Counts out-of-range flow readings per cradle channel across passes,
                             ' and CradleChannel is 1-based. Nothing here resets the count, and the
                             ' device fails once it exceeds TimeOutB.
-                            g_Stations.ItemFromAddress(1).DeviceTimeOut(l_Device.CradleChannel - 1) += 1
-                            If g_Stations.ItemFromAddress(1).DeviceTimeOut(l_Device.CradleChannel - 1) > g_Setting.TimeOutB Then
+                            g_Stations.ItemFromAddress(1).CradleErrorCount(l_Device.CradleChannel - 1) += 1
+                            If g_Stations.ItemFromAddress(1).CradleErrorCount(l_Device.CradleChannel - 1) > g_Setting.TimeOutB Then
                                 msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message050"), l_Device.SerialNo, "", "")
                                 WriteLogList(1, msg)
                                 l_Device.err = -4

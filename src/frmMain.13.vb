@@ -44,20 +44,20 @@ Partial Public Class frmMain
                         iRet = device.DateTimeWrite(Now)
                         ' Only the GX-2001 gets its clock set from the PC here. A failed write is
                         ' handled the same as a failed flush, as a disconnected station.
-                        If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+                        If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
                             LogMsg = g_ClsAppMessage.GetMessage("Message061")
                             WriteLogList(1, LogMsg)
-                            device.err = BaseDevice.EnumErrorCode.END_STATION_HAS_BEEN_DISCONNECTED
+                            device.err = General.EnumResult.COMMUNICATION_ERROR
                             Err.Raise(vbObjectError + 513, , LogMsg)
                         End If
 
                     End If
                     'メモリデータ（残っていたら..）をEEPROMに書く
                     iRet = device.FlushMemoryDataUpdate
-                    If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+                    If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
                         LogMsg = g_ClsAppMessage.GetMessage("Message061")
                         WriteLogList(1, LogMsg)
-                        device.err = BaseDevice.EnumErrorCode.END_STATION_HAS_BEEN_DISCONNECTED
+                        device.err = General.EnumResult.COMMUNICATION_ERROR
                         Err.Raise(vbObjectError + 513, , LogMsg)
                     End If
 
@@ -91,7 +91,7 @@ Partial Public Class frmMain
         Next
 
         iRet = UpdateCheck(cnt)
-        If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+        If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
             LogMsg = g_ClsAppMessage.GetMessage("Message576")
             WriteLogList(1, LogMsg)
         End If
@@ -100,7 +100,7 @@ Partial Public Class frmMain
         ' results are read. A nonzero return means no calibrating device finished without error,
         ' and raising here skips the result pass entirely.
         iRet = setProcErrorLog(calDatePc, BaseDevice.EnumStatus.Calibration, logOleDB)
-        If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+        If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
             Err.Raise(vbObjectError + 513)
         End If
 
@@ -116,10 +116,10 @@ Partial Public Class frmMain
                 If device.Status = BaseDevice.EnumStatus.Calibration Then
                     '----- 補正値の取得 -----
                     iRet = device.LastCalibrationHistoryRead(device.ID, logOleDB)
-                    If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+                    If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
                         LogMsg = g_ClsAppMessage.GetMessage("Message061")
                         WriteLogList(1, LogMsg)
-                        device.err = BaseDevice.EnumErrorCode.END_STATION_HAS_BEEN_DISCONNECTED
+                        device.err = General.EnumResult.COMMUNICATION_ERROR
                         Err.Raise(vbObjectError + 513, , LogMsg)
                     End If
 
@@ -131,10 +131,10 @@ Partial Public Class frmMain
                             If device.Sensor(CalNo - 1) <> "" Then
 
                                 iRet = device.CalibrationHistoryRead(device.ID, CalNo, calDatePc, logOleDB)
-                                If iRet <> BaseDevice.EnumErrorCode.NO_ERROR Then
+                                If iRet <> BaseDevice.EnumErrorCode.ERROR_SUCCESS Then
                                     LogMsg = g_ClsAppMessage.GetMessage("Message061")
                                     WriteLogList(1, LogMsg)
-                                    device.err = BaseDevice.EnumErrorCode.END_STATION_HAS_BEEN_DISCONNECTED
+                                    device.err = General.EnumResult.COMMUNICATION_ERROR
                                     Err.Raise(vbObjectError + 513, , LogMsg)
                                 Else
                                     '２重登録されるのを防ぐためselectしてinsertを行う
@@ -504,7 +504,7 @@ Partial Public Class frmMain
             Return -1
         End If
 
-        Return BaseDevice.EnumErrorCode.NO_ERROR
+        Return BaseDevice.EnumErrorCode.ERROR_SUCCESS
 
     End Function
 

@@ -44,7 +44,7 @@ Partial Public Class frmMain
 
         'clear all Cradle time
         For Each device In g_Stations.ItemFromAddress(1).Devices
-            g_Stations.ItemFromAddress(1).Item(device.CradleChannel - 1) = 0
+            g_Stations.ItemFromAddress(1).CradleErrorCount(device.CradleChannel - 1) = 0
         Next
 
         'start
@@ -71,12 +71,12 @@ Partial Public Class frmMain
                                     End If
 
                                     If device.MiniFlow > device.ADValue.Read.Ch7 Or device.MaxFlow < device.ADValue.Read.Ch7 Then
-                                        CradleCheck = g_Stations.ItemFromAddress(1).Item(device.CradleChannel - 1)
-                                        g_AppLog.WriteLine(AppLog.EnumLogMode.Warning, _
+                                        CradleCheck = g_Stations.ItemFromAddress(1).CradleErrorCount(device.CradleChannel - 1)
+                                        g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, _
                                         "Low Flow (" & device.SerialNo & ") [" & CStr(CradleCheck) & "] " & device.MiniFlow & ">" & device.ADValue.Read.Ch7)
 
-                                        g_Stations.ItemFromAddress(1).Item(device.CradleChannel - 1) += 1
-                                        If g_Stations.ItemFromAddress(1).Item(device.CradleChannel - 1) > g_Setting.TimeOutB Then
+                                        g_Stations.ItemFromAddress(1).CradleErrorCount(device.CradleChannel - 1) += 1
+                                        If g_Stations.ItemFromAddress(1).CradleErrorCount(device.CradleChannel - 1) > g_Setting.TimeOutB Then
                                             tempStr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message050"), device.SerialNo, "", "")
                                             WriteLogList(1, tempStr)
                                             device.err = -4
@@ -147,7 +147,7 @@ Partial Public Class frmMain
                                 End If
 
                                 For sensorNo = 1 To device.SensorCount
-                                    If device.Item(sensorNo - 1) <> "" Then
+                                    If device.Sensor(sensorNo - 1) <> "" Then
                                         If Not device.ZeroCalibration.Write.SensorIsOK(sensorNo - 1) Then
                                             WriteLogList(2, "Zero Calibration failed")
                                             tempStr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message581"), device.SerialNo, "", "")

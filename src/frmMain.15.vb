@@ -29,7 +29,7 @@ Partial Public Class frmMain
         Dim iTmp As Short
 
         Try
-            clsODB = New OleDbCon(g_Setting.DataLocation)
+            clsODB = New OleDbCon(g_Setting.DataLocation, MDB_PASSWORD, SQL_RETRY_INTERVAL, SQL_RETRY_TIMES)
             drTmp = clsODB.SelectSql(sql)
             If Not drTmp.Read Then
                 drTmp.Close()
@@ -40,7 +40,7 @@ Partial Public Class frmMain
             drTmp.Close()
 
             For iTmp = 0 To dev.SensorCmdCount - 1
-                If dev.SenosrCmd(iTmp) = sSensor Then
+                If dev.Sensor(iTmp) = sSensor Then
                     Return iTmp
                 End If
             Next

@@ -364,7 +364,7 @@ Partial Public Class frmMain
                                         If c.MiniFlow > c.ADValue.Read.Ch7 Or c.MaxFlow < c.ADValue.Read.Ch7 Then
                                             Dim lowFlowCount As Short = g_Stations(1)(c.CradleChannel - 1)
                                             g_AppLog.WriteLine( _
-                                                AppLog.EnumLogMode.IO, _
+                                                AppLog.EnumLogMode.RELEASE, _
                                                 "Low Flow (" & c.SerialNo & ") [" & lowFlowCount & "] " & c.MiniFlow & ">" & c.ADValue.Read.Ch7)
                                             g_Stations(1)(c.CradleChannel - 1) += 1
                                             If g_Stations(1)(c.CradleChannel - 1) > g_Setting.TimeOutB Then

@@ -71,7 +71,7 @@ Partial Public Class frmMain
             ' reset to IDLE, but polling is still flagged on.
             cb = ReviewProgramStatus()
             If cb Then
-                CommandEnable(CommandValidate.IDLE)
+                CommandEnable(0)
             End If
             m_Polling = True
         Else
@@ -85,7 +85,7 @@ Partial Public Class frmMain
                 m_PollingThread.IsBackground = True
                 m_PollingThread.Name = "Polling"
                 m_PollingThread.Start()
-                CommandEnable(CommandValidate.ALL)
+                CommandEnable(-1)
                 Status = EnumStatus.POLLING_STOPPED
                 SetPortSignal = False
             Else

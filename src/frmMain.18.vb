@@ -210,7 +210,7 @@ Partial Public Class frmMain
                                     Status = EnumStatus.DOWNLOAD
                                     intLastError = PreInserDevicetLog(objTmpGX)
                                     g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_NORMAL
-                                    g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) = 0
+                                    g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0
                                     RefreshDeviceList() ' 1.0.1 Message Report
                                     strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message068"), strSerial, intCradle - 1, "")
                                     WriteLogList(1, strMessage) ' 0.4.3 Insert Device Log Label 1
@@ -238,7 +238,7 @@ Partial Public Class frmMain
                                         Err.Raise(vbObjectError + 513, , strMessage)
                                     End If
                                     g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_NORMAL
-                                    g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) = 0
+                                    g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0
                                     objTmpGX.Status = BaseDevice.EnumStatus.Download
                                     intLastError = g_Stations.ItemFromAddress(1).CradleLEDWrite(intCradle, BaseStation.EnumLED.BLINK_ORANGE)
                                     If intLastError <> 0 Then
@@ -290,7 +290,7 @@ Partial Public Class frmMain
                                             ' hours are not shown. For example, 1:05:10 is logged
                                             ' as 05:10.
                                             elapsedtime = datetimenow.Subtract(objTmpObj.datetimeTmp)
-                                            g_AppLog.WriteLine(AppLog.EnumLogMode.INFO, "Download GX->DM (" & objTmpObj.SerialNo & ") " & Format(elapsedtime.Minutes, "00") & ":" & Format(elapsedtime.Seconds, "00"))
+                                            g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download GX->DM (" & objTmpObj.SerialNo & ") " & Format(elapsedtime.Minutes, "00") & ":" & Format(elapsedtime.Seconds, "00"))
                                             intLastError = objTmpObj.BalvePompWrite(False)
                                             If intLastError <> 0 Then
                                                 strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), intCradle - 1, "", "")
@@ -368,7 +368,7 @@ Partial Public Class frmMain
                                             ' intDevice equals intCradle within the Try. A cradle
                                             ' already marked STS_FAILURE keeps that status.
                                             If g_Stations.ItemFromAddress(1).CradleStatus(intDevice - 1) <> BaseStation.EnumStatus.STS_FAILURE Then g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_NORMAL
-                                            g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) = 0
+                                            g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0
                                             RefreshDeviceList()
 
                                             ' *********************************************
@@ -422,7 +422,7 @@ Partial Public Class frmMain
                                     ' *****************************************
                                     ' 0.7.2
                                     g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_NORMAL
-                                    g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) = 0
+                                    g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0
                                     ' *****************************************
                                     RefreshDeviceList() ' 1.0.2
                                     strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), strCurDevice, intCradle - 1, "")
@@ -453,7 +453,7 @@ Partial Public Class frmMain
                         ' an exception. It therefore persists only while failures keep occurring.
                         If g_Stations.ItemFromAddress(1).CradleStatus(intDevice - 1) = BaseStation.EnumStatus.STS_ERROR Then
                             g_Stations.ItemFromAddress(1).CradleStatus(intDevice - 1) = BaseStation.EnumStatus.STS_NORMAL
-                            g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) = 0 ' 0.7.5
+                            g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0 ' 0.7.5
                             RefreshDeviceList() ' 1.0.2
                         End If
 
@@ -483,11 +483,11 @@ Partial Public Class frmMain
                         g_LastCommand = strLastCommand
                         If strDeviceName <> "NOTUSED" Then   ' 0.4.0 Add
                             ' If Not GX Then Timeout or Other Error then Report Timeout Error
-                            g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) += 1 '0.7.5
+                            g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) += 1 '0.7.5
                             ' CheckCounter counts failed passes and is reset by every successful
                             ' download, eject and error recovery. Example: TimeOutB 3 reports the
                             ' error and sets STS_ERROR on the 4th failure.
-                            If g_Stations.ItemFromAddress(1).CheckCounter(intCradle - 1) > g_Setting.TimeOutB Then
+                            If g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) > g_Setting.TimeOutB Then
                                 strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), intCradle - 1, "", "")
                                 WriteLogList(1, strMessage) ' 0.4.3 Insert Device Log Label 1
                                 g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_ERROR

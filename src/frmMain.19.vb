@@ -116,10 +116,10 @@ Partial Public Class frmMain
                     strSQL = strSQL & " ,-1"
                     strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.Model())
                     strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.SerialNo())
-                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.StationID.Read())
-                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.UserID.Read())
+                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.StationID.Read)
+                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.UserID.Read)
                     strSQL = strSQL & " ," & dbCon.Val2SqlStr(Now())
-                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.TemporarySerialNumber().Read())
+                    strSQL = strSQL & " ," & dbCon.Val2SqlStr(dev.TemporarySerialNumber().Read)
                     strSQL = strSQL & " ," & dbCon.Val2SqlStr("     ")
                     ' Now() is read separately for DATE_TIME and LOAD_DATE, so the two values can
                     ' differ slightly.

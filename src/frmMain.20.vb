@@ -45,14 +45,14 @@ Partial Public Class frmMain
             If intResult <> 0 Then flgExpFail = True
 
 
-            ' An empty gas name marks an unused slot. Its SensorRead entry is blanked, and the
+            ' An empty gas name marks an unused slot. Its Sensor entry is blanked, and the
             ' sensor insert loop below skips blank entries.
             For intID As Integer = 0 To dev.SensorCount - 1
                 With dev.AllGasData
                     If .Read.GasName(intID) <> "" Then
-                        dev.SensorRead(intID) = .Read.GasName(intID) & "(" & .Read.Unit(intID) & ")"
+                        dev.Sensor(intID) = .Read.GasName(intID) & "(" & .Read.Unit(intID) & ")"
                     Else
-                        dev.SensorRead(intID) = ""
+                        dev.Sensor(intID) = ""
                     End If
                 End With
             Next intID
@@ -413,7 +413,7 @@ Partial Public Class frmMain
                     ' The loop is 1-based. Device arrays are indexed intID - 1, while SENSOR_NO
                     ' stores the 1-based slot.
                     For intID As Integer = 1 To dev.SensorCount
-                        If dev.SensorRead(intID - 1) <> "" Then
+                        If dev.Sensor(intID - 1) <> "" Then
                             strSql = "SELECT ID"
                             strSql &= " FROM M_SENSOR"
                             ' Single quotes are doubled so that gas names and units can be

@@ -26,6 +26,11 @@ Partial Public Class frmMain
         CANCEL
         CLEARLOG
         DISCHARGE
+        COMMAND
+        COMMAND_SNO
+        COMMUNICATION
+        FIRMWARE_UPDATE
+        INITIALIZE
     End Enum
 
     Private Enum EnumDeviceImage

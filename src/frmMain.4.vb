@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Threading
+Imports CalibrationStation.General
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -29,14 +30,14 @@ Partial Public Class frmMain
         Me.Font = g_Setting.Font
 
         Me.Text = Application.ProductName & " (P.No.04033 )"
-        btnSolenoids.Image = New Bitmap(Application.StartupPath & "\bmp\MainSolenoid.gif")
-        btnCylinders.Image = New Bitmap(Application.StartupPath & "\bmp\MainCylinder.gif")
-        btnConfig.Image = New Bitmap(Application.StartupPath & "\bmp\MainConfig.gif")
-        btnViewLogs.Image = New Bitmap(Application.StartupPath & "\bmp\MainLog.gif")
-        btnExit.Image = New Bitmap(Application.StartupPath & "\bmp\MainExit.gif")
-        btnPrint.Image = New Bitmap(Application.StartupPath & "\bmp\btnPrint.gif")
-        btnSave.Image = New Bitmap(Application.StartupPath & "\bmp\btnSave.gif")
-        btnClipBoard.Image = New Bitmap(Application.StartupPath & "\bmp\btnClipBoard.gif")
+        btnSolenoids.Image = New Bitmap((Application.StartupPath & "\bmp\MainSolenoid.gif").Replace("\", "/"))
+        btnCylinders.Image = New Bitmap((Application.StartupPath & "\bmp\MainCylinder.gif").Replace("\", "/"))
+        btnConfig.Image = New Bitmap((Application.StartupPath & "\bmp\MainConfig.gif").Replace("\", "/"))
+        btnViewLogs.Image = New Bitmap((Application.StartupPath & "\bmp\MainLog.gif").Replace("\", "/"))
+        btnExit.Image = New Bitmap((Application.StartupPath & "\bmp\MainExit.gif").Replace("\", "/"))
+        btnPrint.Image = New Bitmap((Application.StartupPath & "\bmp\btnPrint.gif").Replace("\", "/"))
+        btnSave.Image = New Bitmap((Application.StartupPath & "\bmp\btnSave.gif").Replace("\", "/"))
+        btnClipBoard.Image = New Bitmap((Application.StartupPath & "\bmp\btnClipBoard.gif").Replace("\", "/"))
 
         m_Station = New Station2003
         g_Stations.Add(m_Station)
@@ -194,7 +195,7 @@ Partial Public Class frmMain
         ' Cradle numbers run from 1 but the arrays are 0-based, hence Signal - 1. With a
         ' CradleCount of 0 nothing is reset.
         For Signal = 1 To g_Stations.ItemFromAddress(1).CradleCount
-            g_Stations.ItemFromAddress(1).Solenoid(Signal - 1) = 0
+            g_Stations.ItemFromAddress(1).CradleErrorCount(Signal - 1) = 0
             g_Stations.ItemFromAddress(1).CradleStatus(Signal - 1) = BaseStation.EnumStatus.STS_NORMAL
         Next
 
@@ -363,10 +364,10 @@ Partial Public Class frmMain
 
             ' m_Day starts at 0 and Day() returns 1 to 31, so the first tick always refreshes.
             ' After that it refreshes once whenever the calendar day changes.
-            If Day(Now) <> m_Day Then
+            If DateAndTime.Day(Now) <> m_Day Then
                 Call RefreshSolenoidSignal()
 
-                m_Day = Day(Now)
+                m_Day = DateAndTime.Day(Now)
                 Call RefreshDeviceList()
             End If
 

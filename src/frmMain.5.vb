@@ -52,7 +52,7 @@ Partial Public Class frmMain
 
             '' To wait background job stop
             '' Polling Service
-            While PollingEnable(False) <> Polling.ContinueRun
+            While PollingEnable(False) <> 0
                 Thread.Sleep(10)
                 Application.DoEvents()
             End While
@@ -60,8 +60,8 @@ Partial Public Class frmMain
             frmWaiting.Dispose()
             frmWaiting = Nothing
 
-            Dim frmPassword As CalibrationStation.Formula.frmPassword
-            frmPassword = New CalibrationStation.Formula.frmPassword
+            Dim frmPassword As frmPassword
+            frmPassword = New frmPassword
 
             Dim dResult As DialogResult
             dResult = frmPassword.ShowDialog()
@@ -87,8 +87,8 @@ Partial Public Class frmMain
             Dim current_Port As String = g_Setting.Port
             Dim currentWaitingTimeForAutoPowerOff As Integer = g_Setting.WaitingTimeForAutoPowerOff
 
-            Dim frmConfig As CalibrationStation.Formula.frmConfig
-            frmConfig = New CalibrationStation.Formula.frmConfig(bCheck2ConfigReadOnly)
+            Dim frmConfig As frmConfig
+            frmConfig = New frmConfig(bCheck2ConfigReadOnly)
             Me.AddOwnedForm(frmConfig)
 
             If frmConfig.ShowDialog() = Windows.Forms.DialogResult.OK Then

@@ -116,13 +116,13 @@ Partial Public Class frmMain
 
 
     ''' <summary>
-    ''' Only INVALID_CRADLE yields text. Every other value gives "".
+    ''' Only DuplicateSerialNo yields text. Every other value gives "".
     ''' </summary>
     Private Function GetCradleStr(ByVal stsCode As BaseStation.EnumErrString) As String
         Select Case stsCode
-            Case BaseStation.EnumErrString.STRING_EMPTY
+            Case BaseStation.EnumErrString.Standby
                 GetCradleStr = ""
-            Case BaseStation.EnumErrString.INVALID_CRADLE
+            Case BaseStation.EnumErrString.DuplicateSerialNo
                 GetCradleStr = g_ClsAppMessage.GetMessage("String167")
             Case Else
                 GetCradleStr = ""

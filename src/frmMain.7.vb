@@ -255,7 +255,7 @@ Partial Public Class frmMain
                                     tsp = tmp.Subtract(d1.datetimeTmp)
                                     ' Only the Minutes and Seconds components are logged. A
                                     ' transfer of 1 h 2 min 5 s therefore shows as 02:05.
-                                    g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG_, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
+                                    g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
                                     d1.intTmp = 0
                                     g_Stations.ItemFromAddress(1).CradleStatus(d1.CradleChannel - 1) = BaseStation.EnumStatus.STS_NORMAL
 
@@ -309,7 +309,7 @@ Partial Public Class frmMain
                                     If g_Stations.ItemFromAddress(1).DeviceMemoryTransmitConfirm.Read = True Then
                                         tmp = Now
                                         tsp = tmp.Subtract(d1.datetimeTmp)
-                                        g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG_, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
+                                        g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
                                         d1.intTmp = 0
                                         g_Stations.ItemFromAddress(1).CradleStatus(d1.CradleChannel - 1) = BaseStation.EnumStatus.STS_NORMAL
                                     End If
@@ -373,7 +373,7 @@ Partial Public Class frmMain
                                         Dim tmp As Date
                                         tmp = Now
                                         tsp = tmp.Subtract(d1.datetimeTmp)
-                                        g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG_, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
+                                        g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download GX->DM (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
                                         d1.intTmp = 0
                                         g_Stations.ItemFromAddress(1).CradleStatus(d1.CradleChannel - 1) = BaseStation.EnumStatus.STS_NORMAL
                                     End If
@@ -409,7 +409,7 @@ Partial Public Class frmMain
                                     Dim tmp As Date
                                     tmp = Now
                                     tsp = tmp.Subtract(d1.datetimeTmp)
-                                    g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG_, "Download DM->PC (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
+                                    g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download DM->PC (" & d1.SerialNo & ") " & Format(tsp.Minutes, "00") & ":" & Format(tsp.Seconds, "00"))
                                 End If
 
                             End If

@@ -28,21 +28,21 @@ Partial Public Class frmMain
                     Dev.Status = BaseDevice.EnumStatus.ClearLogs
                     AbortFlag += 1
                     ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Dev.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
-                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Dev.CradleChannel - 1), "", "")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                         Dev.Status = BaseDevice.EnumStatus.Standby
                         Dev.IsSelected = False
                         AbortFlag -= 1
                     End If
 
                     buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message097"), Dev.SerialNo, "", "")
-                    WriteLogList(EnumMessageLevel.RELEASE, buf)
+                    WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
                     ErrNo = Dev.DataLogClearWrite()
-                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message578"), Dev.SerialNo, "", "")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                         Dev.Status = BaseDevice.EnumStatus.Standby
                         Dev.IsSelected = False
                         AbortFlag -= 1
@@ -72,9 +72,9 @@ Partial Public Class frmMain
 
                             ' SUCCEED and TIMEOUT_ERR both mean keep waiting. Any other code drops
                             ' the device from the count.
-                            If (Dev.Check.Ret <> BaseCommunication.EnumErrorCode.SUCCEED) And (Dev.Check.Ret <> BaseCommunication.EnumErrorCode.TIMEOUT_ERR) Then
+                            If (Dev.Check.Ret <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS) And (Dev.Check.Ret <> BaseCommunication.EnumErrorCode.ERROR_TIMEOUT) Then
                                 buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message578"), Dev.SerialNo, "", "")
-                                WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                 Dev.Status = BaseDevice.EnumStatus.Standby
                                 Dev.IsSelected = False
                                 AbortFlag -= 1
@@ -82,7 +82,7 @@ Partial Public Class frmMain
 
                             If Result = True Then
                                 buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message096"), Dev.SerialNo, "", "")
-                                WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                 ' The instrument stays on for g_Setting.WaitingTimeForAutoPowerOff
                                 ' seconds after the clear. With 300, it is due for power-off five
                                 ' minutes from now.
@@ -91,9 +91,9 @@ Partial Public Class frmMain
                                 Call RefreshDeviceListStatus()
 
                                 ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Dev.CradleChannel, BaseStation.EnumLED.ORANGE)
-                                If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                                If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                     buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Dev.CradleChannel - 1), "", "")
-                                    WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                    WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                 End If
 
                                 Dev.IsSelected = False
@@ -119,7 +119,7 @@ Partial Public Class frmMain
             ' The runtime raises the abort again once this handler ends, so the cleanup must
             ' finish here. The Finally block still runs afterwards.
             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message571"), g_ClsAppMessage.GetMessage("String171"), "", "")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
             Dim i As Short = 0
             While i < g_Stations.ItemFromAddress(1).Devices.Count
@@ -129,9 +129,9 @@ Partial Public Class frmMain
                 If Dev.IsSelected Then
                     Dev.Status = BaseDevice.EnumStatus.Standby
                     ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Dev.CradleChannel, BaseStation.EnumLED.ORANGE)
-                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Dev.CradleChannel - 1), "", "")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                     End If
                 End If
                 i += 1
@@ -145,7 +145,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
             buf = g_ClsAppMessage.GetMessage("Message000")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
         Finally
             Call ReviewProgramStatus()
@@ -200,7 +200,7 @@ Continue_For:
 
             ' Retries every 10 ms until polling is stopped, with DoEvents keeping the wait form
             ' painted. Polling is off before the worker thread starts using the station.
-            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.SUCCEED
+            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS
                 System.Threading.Thread.Sleep(10)
                 Application.DoEvents()
             End While
@@ -229,7 +229,7 @@ Continue_For:
             Dim i As Int16
 
             buf = g_ClsAppMessage.GetMessage("Message618")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
             EnableMenu(False)
             CommandEnable(1)
@@ -251,16 +251,16 @@ Continue_For:
                             ' Cnt counts started discharges. A failed start takes the device back
                             ' out of the count.
                             ErrNo = Dev.DischargeWrite(1)
-                            If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                            If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                 buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message615"), CStr(Dev.CradleChannel - 1), "", "")
-                                WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                 Dev.IsSelected = False
                                 Cnt -= 1
                             End If
                             ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Dev.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
-                            If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                            If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                 buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Dev.CradleChannel - 1), "", "")
-                                WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                             End If
                     End Select
                 End If
@@ -272,12 +272,12 @@ Continue_For:
 
         Catch ex As Threading.ThreadAbortException '中止時
             buf = g_ClsAppMessage.GetMessage("Message591") 'DISCHARGE中止
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
             Call doDischarge(True, Cnt)
 
             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message571"), g_ClsAppMessage.GetMessage("String192"), "", "")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
             Dim i As Short = 0
             While i < g_Stations.ItemFromAddress(1).Devices.Count
@@ -287,9 +287,9 @@ Continue_For:
                 If Dev.IsSelected Then
                     Dev.Status = BaseDevice.EnumStatus.Standby
                     ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Dev.CradleChannel, BaseStation.EnumLED.ORANGE)
-                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Dev.CradleChannel - 1), "", "")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                     End If
                 End If
                 i += 1
@@ -301,7 +301,7 @@ Continue_For:
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
             buf = g_ClsAppMessage.GetMessage("Message000")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
         Finally
             Call ReviewProgramStatus()
@@ -335,9 +335,9 @@ Continue_For:
                     Select Case Dev.Model
                         Case "GX-2009"
                             ErrNo = Dev.DischargeWrite(0)
-                            If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                            If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                 buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message616"), CStr(Dev.CradleChannel - 1), "", "")
-                                WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                 Dev.IsSelected = False
                                 Cnt -= 1
                             End If
@@ -366,13 +366,13 @@ Continue_For:
                                     ' TIMEOUT_ERR keeps polling.
                                     If Dev.Status = BaseDevice.EnumStatus.Discharge Then   '2010/02/02
                                         Result = g_Stations.ItemFromAddress(1).CheckComplete(Dev.CradleChannel, "JB")
-                                        If g_Stations.ItemFromAddress(1).Check.Ret <> BaseCommunication.EnumErrorCode.SUCCEED And _
-                                           g_Stations.ItemFromAddress(1).Check.Ret <> BaseCommunication.EnumErrorCode.TIMEOUT_ERR Then
+                                        If g_Stations.ItemFromAddress(1).Check.Ret <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS And _
+                                           g_Stations.ItemFromAddress(1).Check.Ret <> BaseCommunication.EnumErrorCode.ERROR_TIMEOUT Then
                                             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message617"), CStr(Dev.CradleChannel - 1), "", "")
-                                            WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                             Dev.IsSelected = False
                                             Cnt -= 1
-                                        ElseIf g_Stations.ItemFromAddress(1).Check.Ret = BaseCommunication.EnumErrorCode.SUCCEED Then
+                                        ElseIf g_Stations.ItemFromAddress(1).Check.Ret = BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                             Dev.Status = BaseDevice.EnumStatus.Standby
                                             Dev.IsSelected = False
                                             Cnt -= 1
@@ -382,7 +382,7 @@ Continue_For:
                                     Ch = Dev.CradleChannel
                                     Dim SelfNo As String = Dev.SerialNo
                                     ErrNo = g_Stations.ItemFromAddress(1).DeviceConnectionConfirmRead(Ch)
-                                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
                                         ' The catch below takes only thread aborts, so this error
                                         ' leaves doDischarge and ends the whole discharge job
@@ -393,7 +393,7 @@ Continue_For:
                                     ' "NOTUSED" from the connection check is treated as an empty
                                     ' cradle, which ends that device's discharge.
                                     If ConfirmReadStr = "NOTUSED" Then
-                                        WriteLogList(EnumMessageLevel.OPERATION, "Cradle #" & Format(Ch, "00") & " Eject " & SelfNo)
+                                        WriteLogList(AppLog.EnumLogMode.DEBUG, "Cradle #" & Format(Ch, "00") & " Eject " & SelfNo)
                                         ' i was already advanced, so i - 1 is the current device.
                                         ' After the removal the later devices move down one place,
                                         ' so the next one is skipped this pass and checked on the
@@ -402,23 +402,23 @@ Continue_For:
                                         g_Stations.ItemFromAddress(1).Devices.Remove(i - 1)
                                         Dev9999 = Nothing
                                         g_Stations.ItemFromAddress(1).CradleStatus(Dev.CradleChannel) = BaseStation.EnumStatus.STS_NORMAL
-                                        g_Stations.ItemFromAddress(1).Cradles(Dev.CradleChannel) = 0
+                                        g_Stations.ItemFromAddress(1).CradleErrorCount(Dev.CradleChannel) = 0
                                         RefreshDeviceList()
                                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), SelfNo, CStr(Ch), "")
-                                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                         ' A failure switching off this channel's valve and pump
                                         ' ends the job the same way as a failed connection read.
                                         ErrNo = g_Stations.ItemFromAddress(1).BalvePompWrite(Ch, 0)
-                                        If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                                        If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
                                             Err.Raise(-2147220991, , buf)
                                         End If
                                         Dev.Status = BaseDevice.EnumStatus.Standby
                                         Call RefreshDeviceListStatus()
                                         ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Ch, BaseStation.EnumLED.ORANGE)
-                                        If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                                        If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
-                                            WriteLogList(EnumMessageLevel.RELEASE, buf)
+                                            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                         End If
                                         Dev.IsSelected = False
                                         Cnt -= 1
@@ -453,7 +453,7 @@ Continue_For:
             Me.AddOwnedForm(frmWait)
             frmWait.Show()
 
-            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.SUCCEED
+            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS
                 System.Threading.Thread.Sleep(10)
                 Application.DoEvents()
             End While
@@ -499,7 +499,7 @@ Continue_For:
             Me.AddOwnedForm(frmWait)
             frmWait.Show()
 
-            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.SUCCEED
+            While PollingEnable(False) <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS
                 System.Threading.Thread.Sleep(10)
                 Application.DoEvents()
             End While
@@ -538,12 +538,12 @@ Continue_For:
                     ' Sends one power-off command per device without waiting for completion.
                     ' Status and selection are left unchanged.
                     ErrNo = Dev.PowerOffWrite()
-                    If ErrNo <> BaseCommunication.EnumErrorCode.SUCCEED Then
+                    If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                         buf = g_ClsAppMessage.GetMessage("Message061")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                     Else
                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message589"), Dev.SerialNo, "", "")
-                        WriteLogList(EnumMessageLevel.RELEASE, buf)
+                        WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                     End If
                 End If
                 i += 1
@@ -551,14 +551,14 @@ Continue_For:
 
         Catch ex As Threading.ThreadAbortException
             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message571"), g_ClsAppMessage.GetMessage("Message107"), "", "")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
             ' Exit Sub here still runs the Finally block.
             Exit Sub
 
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
             buf = g_ClsAppMessage.GetMessage("Message000")
-            WriteLogList(EnumMessageLevel.RELEASE, buf)
+            WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
 
         Finally
             Call ReviewProgramStatus()

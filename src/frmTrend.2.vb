@@ -96,16 +96,16 @@ Partial Public Class frmTrend
 		lhdHeader.Font = g_Setting.Font
 		
 		'ボタンイメージ設定
-		Me.btnPrint.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\btnPrint.gif")
-		Me.btnSave.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\btnSave.gif")
-		Me.btnClipBoard.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\btnClipBoard.gif")
-		Me.btnHeader.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogHeader.gif")
-		Me.btnLeftRight.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogPlacement1.gif")
-		Me.btnRightLeft.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogPlacement2.gif")
-		Me.btnUpDown.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogPlacement3.gif")
-		Me.btnDownUp.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogPlacement4.gif")
-		Me.btnRestore.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogGraphRestore.gif")
-		Me.btnPrevious.Image = New System.Drawing.Bitmap(Application.StartupPath & "\bmp\LogGraphPrevious.gif")
+		Me.btnPrint.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\btnPrint.gif").Replace("\", "/"))
+		Me.btnSave.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\btnSave.gif").Replace("\", "/"))
+		Me.btnClipBoard.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\btnClipBoard.gif").Replace("\", "/"))
+		Me.btnHeader.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogHeader.gif").Replace("\", "/"))
+		Me.btnLeftRight.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogPlacement1.gif").Replace("\", "/"))
+		Me.btnRightLeft.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogPlacement2.gif").Replace("\", "/"))
+		Me.btnUpDown.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogPlacement3.gif").Replace("\", "/"))
+		Me.btnDownUp.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogPlacement4.gif").Replace("\", "/"))
+		Me.btnRestore.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogGraphRestore.gif").Replace("\", "/"))
+		Me.btnPrevious.Image = New System.Drawing.Bitmap((Application.StartupPath & "\bmp\LogGraphPrevious.gif").Replace("\", "/"))
 		
 		'グラフリストの幅を設定する
 		Me.pnlList.Width = Me.pnlListAndGraph.Width / 2

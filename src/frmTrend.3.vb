@@ -307,7 +307,7 @@ Partial Public Class frmTrend
             For i = 0 To m_Graph.DataUBound
                 ' With chkOnlyEvent checked only event rows are listed, so list positions stop
                 ' matching data indexes.
-                If Not (chkOnlyEvent.Checked And m_Graph.DataType(i) = enumDataType.REALDATA) Then
+                If Not (chkOnlyEvent.Checked And m_Graph.DataType(i) = 0) Then
                     lviItem = lvwLogList.Items.Add(CStr(rowIndex))
                     lviItem.SubItems.Add(Format(m_Graph.DataDate(i), "G"))
 
@@ -328,7 +328,7 @@ Partial Public Class frmTrend
                             lviItem.UseItemStyleForSubItems = False
                         End If
 
-                        If m_Graph.DataType(i) = enumDataType.REALDATA Then
+                        If m_Graph.DataType(i) = 0 Then
                             Select Case value
                                 Case -1
                                     lviItem.SubItems.Add("-----")
@@ -412,7 +412,7 @@ Partial Public Class frmTrend
                                 lviItem = lvwLogList.Items(j)
                                 ' if the item is HC item and in real data
                                 If m_Graph.DataType(CInt(lviItem.SubItems(2 + m_Graph.PointDatas.Count).Text)) = _
-                                    enumDataType.REALDATA Then
+                                    0 Then
                                     ' Only numeric text is converted, so OVER, FAIL and dash
                                     ' markers stay. Conversion starts from the value already
                                     ' rounded to Digit places.

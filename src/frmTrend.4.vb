@@ -3,10 +3,6 @@ Imports CalibrationStation.General
 Partial Public Class frmTrend
     Inherits System.Windows.Forms.Form
 
-    Private Declare Function Rectangle Lib "gdi32.dll" (ByVal hdc As IntPtr, ByVal ulCornerX As Int32, ByVal ulCornerY As Int32, ByVal lrCornerX As Int32, ByVal lrCornerY As Int32) As Boolean
-    Private Declare Function SetROP2 Lib "gdi32.dll" (ByVal hdc As IntPtr, ByVal fnDrawMode As Int32) As Boolean
-    Private Declare Function GetStockObject Lib "gdi32.dll" (ByVal fnObject As Int32) As Int32
-    Private Declare Function SelectObject Lib "gdi32.dll" (ByVal hdc As IntPtr, ByVal hgdiObject As Int32) As Int32
 
     ''' <summary>
     ''' Draws, in order, the grid, the Y labels, the X labels and frame, the series lines, the

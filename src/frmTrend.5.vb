@@ -11,8 +11,6 @@ Partial Public Class frmTrend
 
 #Region " m_Graph Variable Declaration "
 
-    <DllImport("gdi32.dll", EntryPoint:="Rectangle")> Private Shared Function Rectangle(ByVal hdc As IntPtr, ByVal ulCornerX As Integer, ByVal ulCornerY As Integer, ByVal lrCornerX As Integer, ByVal lrCornerY As Integer) As Boolean
-    End Function
 
 #End Region
 

@@ -888,7 +888,7 @@ Partial Public Class frmTrend
 		Me.lhdHeader.ImeMode = CType(resources.GetObject("lhdHeader.ImeMode"), System.Windows.Forms.ImeMode)
 		Me.lhdHeader.LEL = True
 		Me.lhdHeader.Location = CType(resources.GetObject("lhdHeader.Location"), System.Drawing.Point)
-		Me.lhdHeader.LogType = CalibrationStation.LogType.VOL
+		Me.lhdHeader.LogType = 0
 		Me.lhdHeader.Name = "lhdHeader"
 		Me.lhdHeader.RightToLeft = CType(resources.GetObject("lhdHeader.RightToLeft"), System.Windows.Forms.RightToLeft)
 		Me.lhdHeader.Size = CType(resources.GetObject("lhdHeader.Size"), System.Drawing.Size)

@@ -58,6 +58,17 @@ Public Class AppLog
     End Sub
 End Class
 
+''' <summary>
+''' Error codes kept in device.err and stored with the calibration and test results.
+''' </summary>
+Public Enum EnumResult
+    INSUFFICIENT_FLOW = -4
+    COMMUNICATION_ERROR = -5
+    ZERO_CALIBRATION_FAIL = -6
+    TIMEOUT = -7
+    SYSTEM_ERROR = -9
+End Enum
+
 Public Class AppMessage
     Public Function GetMessage(ByVal resStr As String) As String
         ' Resources are looked up by the runtime type, so a derived class reads its own resources.
@@ -1188,6 +1199,27 @@ Public Class Graph
             ' - 畫橫線
             m_Graphics.DrawLine(m_Pen, gradX, minY * dataY, gradX, maxY * dataY)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Marks an event at the X value dataX: a markWidth x markHeight box dataY pixels above the X
+    ''' axis, with the event name over it, both in the shared Brush and Font.
+    ''' </summary>
+    Public Sub DrawEvent(ByVal dataX As Integer, ByVal markWidth As Integer, ByVal markHeight As Integer, ByVal eventName As Object, ByVal dataY As Integer)
+        Dim gradX As Integer
+
+        If m_Height <= (m_MarginTop + m_MarginBottom) Or m_Width <= (m_MarginLeft + m_MarginRight) Then
+            Exit Sub
+        End If
+        If dataX < m_MinX Or dataX > m_MaxX Then
+            Exit Sub
+        End If
+
+        gradX = CInt((dataX - m_MinX) * (m_Width - (m_MarginLeft + m_MarginRight)) / (m_MaxX - m_MinX))
+        m_Graphics.ResetTransform()
+        m_Graphics.TranslateTransform(m_MarginLeft, m_Height - m_MarginBottom)
+        m_Graphics.FillRectangle(m_Brush, gradX - markWidth \ 2, -dataY - markHeight, markWidth, markHeight)
+        m_Graphics.DrawString(g_ClsStringHandler.DBNull2NullStr(eventName), m_Font, m_Brush, gradX, -dataY - markHeight - m_Font.GetHeight(m_Graphics))
     End Sub
 End Class
 End Namespace

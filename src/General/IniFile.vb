@@ -3,7 +3,8 @@ Namespace General
 ''' Wraps the ANSI kernel32 profile functions, so section names, keys and values are converted
 ''' through the system ANSI code page.
 ''' </summary>
-Public Class IniFile
+Partial Public Class IniFile
+#If Not STUBS Then
     Protected Declare Function GetPrivateProfileString Lib "kernel32" Alias _
            "GetPrivateProfileStringA" (ByVal lpApplicationName As String, _
                                        ByVal lpKeyName As String, _
@@ -17,6 +18,7 @@ Public Class IniFile
                                           ByVal lpKeyName As String, _
                                           ByVal lpString As String, _
                                           ByVal lpFileName As String) As Int32
+#End If
 
 
     Public Function ReadValueFromIniFile(ByVal sectionName As String, _

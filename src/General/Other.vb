@@ -58,7 +58,7 @@ Public Class Other
         If Not System.IO.File.Exists(fileName) Then
             Exit Sub
         End If
-        newImg = New Bitmap(fileName)
+        newImg = New Bitmap(fileName.Replace("\", "/"))
         imgList.Images.Add(newImg)
     End Sub
 
