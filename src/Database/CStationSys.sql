@@ -1,0 +1,108 @@
+-- System database CStationSys.mdb (the build makes it with sqlite3 next to the program).
+-- Final upgraded shape: no M_ALARMDEF.POSITION, no SYS_20040208, M_SENSORPOS present.
+-- Types as in CStationLogOrg.sql; Yes/No values are -1 (True) and 0 (False) as in Jet.
+
+-- Sensor master. IDs are gas bit numbers (bit ID-1); 1 and 10 are the HC %LEL / vol% pair,
+-- IDs 1-5 are copied into a new log database, 6-10 ship in its template. -1 = alarm not set.
+CREATE TABLE M_ALARMDEF (
+    ID INTEGER PRIMARY KEY, SENSOR VARCHAR(10) COLLATE NOCASE, UNIT VARCHAR(10) COLLATE NOCASE,
+    ALARM1 REAL, ALARM2 REAL, TWA REAL, STEL REAL, CONCENTRATION REAL, THRESHOLD REAL,
+    THRESHOLD2 REAL, FULLSCALE REAL, DIGIT REAL, ZERO_CHASE BOOLEAN DEFAULT 0);
+INSERT INTO M_ALARMDEF VALUES (1, 'HC', '%LEL', 10, 50, -1, -1, 50, 30, 30, 100, 1, -1);
+INSERT INTO M_ALARMDEF VALUES (2, 'OXY', 'vol%', 19.5, 18, -1, -1, 12, 30, 30, 25, 0.1, 0);
+INSERT INTO M_ALARMDEF VALUES (3, 'H2S', 'ppm', 5, 10, 1, 5, 25, 30, 30, 30, 0.1, -1);
+INSERT INTO M_ALARMDEF VALUES (4, 'CO', 'ppm', 25, 50, 25, 200, 50, 30, 30, 500, 1, -1);
+INSERT INTO M_ALARMDEF VALUES (5, 'SO2', 'ppm', 2, 5, 2, 5, 5, 30, 30, 6, 0.05, -1);
+INSERT INTO M_ALARMDEF VALUES (6, 'NO2', 'ppm', 3, 5, 3, 5, 10, 30, 30, 15, 0.1, -1);
+INSERT INTO M_ALARMDEF VALUES (7, 'NH3', 'ppm', 25, 50, 25, 35, 50, 30, 30, 75, 0.5, -1);
+INSERT INTO M_ALARMDEF VALUES (8, 'HCN', 'ppm', 5, 10, 5, 10, 10, 30, 30, 15, 0.1, -1);
+INSERT INTO M_ALARMDEF VALUES (9, 'CL2', 'ppm', 0.5, 1, 0.5, 1, 2, 30, 30, 3, 0.05, -1);
+INSERT INTO M_ALARMDEF VALUES (10, 'HC', 'vol%', -1, -1, -1, -1, 50, 30, 30, 100, 1, -1);
+
+-- Reference defaults shown beside M_ALARMDEF (never written).
+CREATE TABLE M_ALARMREF (
+    ID INTEGER PRIMARY KEY, SENSOR VARCHAR(10) COLLATE NOCASE, UNIT VARCHAR(10) COLLATE NOCASE,
+    ALARM1 REAL, ALARM2 REAL, TWA REAL, STEL REAL, CONCENTRATION REAL,
+    ZERO_CHASE BOOLEAN DEFAULT 0);
+INSERT INTO M_ALARMREF SELECT ID, SENSOR, UNIT, ALARM1, ALARM2, TWA, STEL, CONCENTRATION,
+    ZERO_CHASE FROM M_ALARMDEF;
+
+-- Sensors allowed per model and slot: character i of POSITION is slot i (combustible in
+-- slot 1, oxygen in slot 2, toxic gases in the others; GX-2009 has 4 slots). ROM_NO and
+-- CRADLE_ROM_NO are the lowest firmware numbers, compared as text.
+CREATE TABLE M_SENSORPOS (
+    ID INTEGER, MODEL VARCHAR(20) COLLATE NOCASE, [POSITION] VARCHAR(10) COLLATE NOCASE,
+    ROM_NO VARCHAR(5) COLLATE NOCASE, CRADLE_ROM_NO VARCHAR(5) COLLATE NOCASE,
+    PRIMARY KEY (ID, MODEL));
+INSERT INTO M_SENSORPOS
+    SELECT A.ID, M.MODEL, substr(CASE A.SENSOR WHEN 'HC' THEN '10000' WHEN 'OXY' THEN '01000'
+        ELSE '00111' END, 1, M.SLOTS), '00000', '00000'
+    FROM M_ALARMDEF AS A,
+        (SELECT 'GX-2001' AS MODEL, 5 AS SLOTS UNION ALL SELECT 'GX-2003', 5
+         UNION ALL SELECT 'GX-2009', 4) AS M;
+
+-- Key/value settings: rights are '-1' (allowed) or '0'; Password is the administrator
+-- password (initial value 'admin').
+CREATE TABLE M_RIGHTUSE ([OBJECT] VARCHAR(50) COLLATE NOCASE PRIMARY KEY, ADMIN TEXT);
+INSERT INTO M_RIGHTUSE VALUES ('Password', 'admin');
+INSERT INTO M_RIGHTUSE VALUES ('CanSolenoidSetting', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('CanCylinderSetting', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('CanDeviceParameterSetting', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('CanDeviceSensorSetting', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('CanCalibration', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('CanBumpTest', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('VisiblePowerEvent', '0');
+INSERT INTO M_RIGHTUSE VALUES ('CanDeviceSensorChoice', '0');
+INSERT INTO M_RIGHTUSE VALUES ('frmLog_chkSerialNo', '-1');
+INSERT INTO M_RIGHTUSE VALUES ('frmLog_chkStationID', '0');
+INSERT INTO M_RIGHTUSE VALUES ('frmLog_chkUserID', '0');
+INSERT INTO M_RIGHTUSE VALUES ('frmLog_rdbType', '0');
+
+-- Gases a cylinder may hold; SYMBOL/UNIT equal the M_ALARMDEF SENSOR/UNIT. LEL is the
+-- %LEL per vol% factor (100 / lower explosive limit in vol%), 0 for a non-combustible gas.
+CREATE TABLE M_GAS (
+    SYMBOL VARCHAR(10) COLLATE NOCASE, NAME VARCHAR(50) COLLATE NOCASE,
+    UNIT VARCHAR(10) COLLATE NOCASE, LEL REAL, PRIMARY KEY (SYMBOL, UNIT));
+INSERT INTO M_GAS VALUES ('HC', 'Hydrocarbon (methane)', '%LEL', 20);
+INSERT INTO M_GAS VALUES ('HC', 'Hydrocarbon (methane)', 'vol%', 20);
+INSERT INTO M_GAS VALUES ('OXY', 'Oxygen', 'vol%', 0);
+INSERT INTO M_GAS VALUES ('H2S', 'Hydrogen sulphide', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('CO', 'Carbon monoxide', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('SO2', 'Sulphur dioxide', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('NO2', 'Nitrogen dioxide', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('NH3', 'Ammonia', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('HCN', 'Hydrogen cyanide', 'ppm', 0);
+INSERT INTO M_GAS VALUES ('CL2', 'Chlorine', 'ppm', 0);
+
+-- Cylinders in use. 0 is the air cylinder (AIR_CYLINDER_NO), hidden from the lists.
+CREATE TABLE T_CYLINDER (
+    CYLINDERNO INTEGER PRIMARY KEY, NAME VARCHAR(50) COLLATE NOCASE, BUMP BOOLEAN DEFAULT 0,
+    CALIBRATION BOOLEAN DEFAULT 0, LOTNO VARCHAR(50) COLLATE NOCASE, EXPERATION DATETIME);
+INSERT INTO T_CYLINDER VALUES (0, 'AIR', 0, 0, '', '2099-12-31 00:00:00');
+
+-- Gases of each cylinder; also of the predefined cylinders of M_CYLINDER, whose numbers
+-- (9001 up) stay clear of the numbers T_CYLINDER hands out (MAX + 1).
+CREATE TABLE R_GAS (
+    SYMBOL VARCHAR(10) COLLATE NOCASE, UNIT VARCHAR(10) COLLATE NOCASE, CYLINDERNO INTEGER,
+    CONCENTRATION REAL);
+CREATE INDEX R_GAS_CYLINDER ON R_GAS (CYLINDERNO);
+INSERT INTO R_GAS VALUES ('HC', '%LEL', 9001, 50);
+INSERT INTO R_GAS VALUES ('OXY', 'vol%', 9001, 12);
+INSERT INTO R_GAS VALUES ('H2S', 'ppm', 9001, 25);
+INSERT INTO R_GAS VALUES ('CO', 'ppm', 9001, 50);
+INSERT INTO R_GAS VALUES ('HC', '%LEL', 9002, 50);
+
+CREATE TABLE M_CYLINDER (
+    PARTNO VARCHAR(20) COLLATE NOCASE PRIMARY KEY, NAME VARCHAR(50) COLLATE NOCASE,
+    CYLINDERNO INTEGER);
+INSERT INTO M_CYLINDER VALUES ('MIX-4', '4-gas mix HC/OXY/H2S/CO', 9001);
+INSERT INTO M_CYLINDER VALUES ('HC-50', 'HC 50 %LEL', 9002);
+
+-- Gas valves: 1 is air, 2-6 are gas inlets (-1 = no cylinder).
+CREATE TABLE T_SOLENOID (SOLENOIDNO INTEGER PRIMARY KEY, CYLINDERNO INTEGER);
+INSERT INTO T_SOLENOID VALUES (1, 0);
+INSERT INTO T_SOLENOID VALUES (2, -1);
+INSERT INTO T_SOLENOID VALUES (3, -1);
+INSERT INTO T_SOLENOID VALUES (4, -1);
+INSERT INTO T_SOLENOID VALUES (5, -1);
+INSERT INTO T_SOLENOID VALUES (6, -1);
