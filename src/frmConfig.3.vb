@@ -304,6 +304,8 @@ Partial Public Class frmConfig
         If m_IsAltevio = True Then
             tabOption.TabPages.RemoveAt(1)
         Else
+            ' Selected first: Mono shows no page when the selected page is removed.
+            tabOption.SelectedIndex = 1
             tabOption.TabPages.RemoveAt(0)
             PrepareParam()
         End If

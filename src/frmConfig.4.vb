@@ -544,7 +544,7 @@ Partial Public Class frmConfig
 
                 'トレンド情報のインポート
 
-                If osqlPrimary.chkTable("T_LOG_HEAD", "FOLDER") = 1 Then
+                If osqlPrimary.chkTable("FOLDER", "T_LOG_HEAD") = 1 Then
 
                     Dim dataFolder As String
                     Dim trendFolder As String

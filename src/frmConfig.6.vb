@@ -460,6 +460,51 @@ Partial Public Class frmConfig
     End Sub
 
     ''' <summary>
+    ''' Writes the controls of the parameter tab back to the settings, as PrepareParam read them.
+    ''' Each setter raises ValueChanged, which marks the settings modified. Nothing is written
+    ''' while PrepareParam fills the controls.
+    ''' </summary>
+    Private Sub Param_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles cmbCom.TextChanged, _
+        chk1.CheckedChanged, chk2.CheckedChanged, chk3.CheckedChanged, chk4.CheckedChanged, chk5.CheckedChanged, _
+        chk6.CheckedChanged, chk7.CheckedChanged, chk8.CheckedChanged, chk9.CheckedChanged, chk10.CheckedChanged, _
+        chkSetCylinder.CheckedChanged, nudExpireNotice.ValueChanged, chkChangePara.CheckedChanged, nudAutoOffTime.ValueChanged, _
+        chkDownLoad.CheckedChanged, chkClaerLog.CheckedChanged, nudDownLoadInterval.ValueChanged, chkManualBump.CheckedChanged, _
+        chkAutoBump.CheckedChanged, nudAutoBumpInterval.ValueChanged, nudAlarm.ValueChanged, chkManualCal.CheckedChanged, _
+        chkAutoCal.CheckedChanged, nudAutoCalInterval.ValueChanged
+
+        If m_DoNotExec2 Then Exit Sub
+        m_SettingForInput.Port = cmbCom.Text
+        Dim cradles As String = ""
+        For Each chk As CheckBox In New CheckBox() {chk1, chk2, chk3, chk4, chk5, chk6, chk7, chk8, chk9, chk10}
+            cradles &= g_ClsStringHandler.Bool2OneZero(chk.Checked)
+        Next
+        m_SettingForInput.AssignedCradles = cradles
+        ' One box stands for two settings; each setter writes both.
+        m_SettingForInput.CanCylinderSetting = chkSetCylinder.Checked
+        m_SettingForInput.CylinderWillExpireNotice = nudExpireNotice.Value
+        m_SettingForInput.CanDeviceParameterSetting = chkChangePara.Checked
+        m_SettingForInput.WaitingTimeForAutoPowerOff = nudAutoOffTime.Value
+        m_SettingForInput.MustReadLogs = chkDownLoad.Checked
+        m_SettingForInput.ClearLogAfterStored = chkClaerLog.Checked
+        m_SettingForInput.DownLoadInterval = nudDownLoadInterval.Value
+        m_SettingForInput.CanBumpTest = chkManualBump.Checked
+        m_SettingForInput.AutoBumpTest = chkAutoBump.Checked
+        m_SettingForInput.BumpTestInterval = nudAutoBumpInterval.Value
+        m_SettingForInput.ValveOpenTimeBumpTest = nudAlarm.Value
+        m_SettingForInput.CanCalibration = chkManualCal.Checked
+        m_SettingForInput.AutoCalibration = chkAutoCal.Checked
+        m_SettingForInput.CalibrationInterval = nudAutoCalInterval.Value
+    End Sub
+
+    ''' <summary>
+    ''' A keystroke in these boxes marks the settings modified; the value itself comes with
+    ''' ValueChanged when the box is left.
+    ''' </summary>
+    Private Sub nud_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles nudAlarm.TextChanged, nudAutoCalInterval.TextChanged
+        If Not m_DoNotExec2 Then m_IsModify = True
+    End Sub
+
+    ''' <summary>
     ''' Adds a label, a number box and a "%" label for each alarm row. Rows are placed by ID: Y =
     ''' (ID - 1) * 32, so ID 3 sits at Y 64.
     ''' </summary>
@@ -505,7 +550,7 @@ Partial Public Class frmConfig
                 nudA.Maximum = 50
                 nudA.Minimum = 20
                 nudA.Size = len
-                nudA.TextAlign = HorizontalAlignment.Right
+                ' Left-aligned: Mono shows no number in a right-aligned NumericUpDown.
                 nudA.Value = defaultRow("Threshold")
                 AddHandler nudA.ValueChanged, AddressOf nudA_ValueChanged
                 ' Validated runs the same handler, so the row is also updated when the user leaves

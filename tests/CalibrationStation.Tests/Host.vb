@@ -40,7 +40,7 @@ Public Module Host
             For Each name As String In New String() {"CStationLog.mdb", "CStation.ini", "station.txt", "CStation.upd"}
                 File.Delete(Path.Combine(Folder, name))
             Next
-            For Each name As String In New String() {"log", "CStationLog.mdb_Trend", "out"}
+            For Each name As String In New String() {"log", "CStationLog_Trend", "out"}
                 If Directory.Exists(Path.Combine(Folder, name)) Then Directory.Delete(Path.Combine(Folder, name), True)
             Next
         End If
