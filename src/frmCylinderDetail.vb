@@ -78,7 +78,6 @@ Public Class frmCylinderDetail
         m_DvwGas.Table = m_DtbGas
         ' With new rows disallowed, the grid keeps the fixed number of slots set up during load.
         m_DvwGas.AllowNew = False
-        dgdGas.SetDataBinding(m_DvwGas, "")
 
         '   ***** a. ﾃｰﾌﾞﾙ形式の設定
         xTableStyle = New DataGridTableStyle
@@ -164,7 +163,7 @@ Public Class frmCylinderDetail
                 OleDbRec = cOleDb.SelectSql(strSQL)
                 OleDbRec.Read()
                 txtLotNo.Text = CStr(OleDbRec.GetValue(0))
-                dtpExperation.Text = CStr(OleDbRec.GetValue(1))
+                dtpExperation.Value = CDate(OleDbRec.GetValue(1))
                 txtName.Text = CStr(OleDbRec.GetValue(2))
                 chkBump.Checked = CBool(OleDbRec.GetValue(3))
                 chkCalibration.Checked = CBool(OleDbRec.GetValue(4))
@@ -181,6 +180,8 @@ Public Class frmCylinderDetail
             Next
 
             m_DtbGas.AcceptChanges()
+            ' Bound once the rows are in: Mono's DataGrid cannot follow rows added after binding.
+            dgdGas.SetDataBinding(m_DvwGas, "")
 
             objGrp = CreateGraphics()
             g_ClsOther.FitWidth(objGrp, dgdGas, m_DvwGas)
@@ -563,10 +564,10 @@ Public Class frmCylinderDetail
     End Sub
 
     ''' <summary>
-    ''' Once the grid scrolls, resizes, is clicked or the form loses focus, the overlaid combo no
-    ''' longer lines up with its cell, so it is hidden.
+    ''' Once the grid scrolls, resizes or the form loses focus, the overlaid combo no longer lines
+    ''' up with its cell, so it is hidden. (Not on Click: Mono raises it after the click that showed the combo.)
     ''' </summary>
-    Private Sub dgdGas_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgdGas.Scroll, dgdGas.Click, Me.Deactivate, dgdGas.SizeChanged
+    Private Sub dgdGas_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgdGas.Scroll, Me.Deactivate, dgdGas.SizeChanged
         cmbGas.Visible = False
     End Sub
 
@@ -610,7 +611,8 @@ Public Class frmCylinderDetail
             dvwPreDefineCylinderCombo.RowFilter = "PartNo = '" & strPartNo & "'"
             If dvwPreDefineCylinderCombo.Count > 0 Then
                 ' The copied gases replace the whole grid, which is then padded back to 10 slots
-                ' as on load.
+                ' as on load. Unbound meanwhile: Mono's DataGrid cannot follow rows added after binding.
+                dgdGas.SetDataBinding(Nothing, "")
                 m_DtbGas.Clear()
 
                 If strPartNo <> "" Then
@@ -655,6 +657,7 @@ Public Class frmCylinderDetail
                     drwGas = m_DtbGas.NewRow()
                     m_DtbGas.Rows.Add(drwGas)
                 Next
+                dgdGas.SetDataBinding(m_DvwGas, "")
 
                 ' The lot number is filled with the predefined part number only after the gas rows
                 ' are loaded.

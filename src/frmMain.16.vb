@@ -30,7 +30,7 @@ Partial Public Class frmMain
         Dim bAutoCalibration As Boolean = False
         Try
 
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 c.intTmp = -1
                 c.err = 0
                 c.BumpToCal = False
@@ -45,7 +45,7 @@ Partial Public Class frmMain
                     c.intTmp = c.FlammablePattern.Read
                     ' The LED blinks orange while the test runs. Orange means standby, green means
                     ' pass and red means fail.
-                    result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
                     c.IsSelected = True
                 Else
                     c.IsSelected = False
@@ -58,7 +58,7 @@ Partial Public Class frmMain
             Dim strSpliter As String = ""
             ' This builds a quoted list for GetSolenoidBitNum. For example, two devices give
             ' "'A1','B2'".
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.Bump Then
                     b = _
                         b & strSpliter & _
@@ -81,10 +81,10 @@ Partial Public Class frmMain
             If result < 0 Then
                 Select Case result
                     Case -1
-                        For Each c In g_Stations(1).Devices
+                        For Each c In g_Stations.ItemFromAddress(1).Devices
                             If c.Status = BaseDevice.EnumStatus.Bump Then
                                 c.Status = c.Status.Standby
-                                result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
+                                result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
                             End If
                         Next
                         msg = g_ClsAppMessage.GetMessage("Message048")
@@ -103,10 +103,10 @@ Partial Public Class frmMain
             For i = 0 To s.GetUpperBound(0)
                 sensorBitSum = sensorBitSum Or s(i).gasBitNum
             Next
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And sensorBitSum) = 0 Then
                     c.Status = BaseDevice.EnumStatus.Standby
-                    result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
 
                     msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message579"), c.SerialNo, "", "")
                     Call WriteLogList(1, msg)
@@ -163,12 +163,12 @@ Partial Public Class frmMain
                 db = New OleDbCon(g_Setting.DataLocation, "<database-password>", 1000, 10)
                 db.BeginTrans()
                 Try
-                    For i = 1 To g_Stations(1).CradleCount
+                    For i = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         ' AssignedCradles has one character per cradle, starting at 1, and "1"
                         ' marks a cradle in use. If the string is shorter than CradleCount, Mid
                         ' returns "" and those cradles are skipped.
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
                             If result <> 0 Then
                                 ' The cradle is reported counted from 0.
                                 msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message592"), i - 1, "", "")
@@ -181,7 +181,7 @@ Partial Public Class frmMain
                             End If
                         End If
                     Next
-                    For Each c In g_Stations(1).Devices
+                    For Each c In g_Stations.ItemFromAddress(1).Devices
                         If c.Status = BaseDevice.EnumStatus.Bump Then
                             result = c.BalvePompWrite(1)
                             If result <> 0 Then
@@ -201,7 +201,7 @@ Partial Public Class frmMain
                     result = setProcErrorLog(dtProcTime, BaseDevice.EnumStatus.Bump, db)
                     If result <> 0 Then Err.Raise(vbObjectError + 513)
 
-                    For Each c In g_Stations(1).Devices
+                    For Each c In g_Stations.ItemFromAddress(1).Devices
                         If c.Status = BaseDevice.EnumStatus.Bump Then
                             result = c.BalvePompWrite(0)
                             If result <> 0 Then
@@ -225,7 +225,7 @@ Partial Public Class frmMain
 
                             result = setProcErrorLog(dtProcTime, BaseDevice.EnumStatus.Bump, db)
                             If result <> 0 Then Err.Raise(vbObjectError + 513)
-                            For Each c In g_Stations(1).Devices
+                            For Each c In g_Stations.ItemFromAddress(1).Devices
                                 ' The empty ThreadAbortException catch does not stop an abort. The
                                 ' runtime re-raises it at the end of the catch, so the abort
                                 ' leaves the per-device loop.
@@ -267,7 +267,7 @@ Partial Public Class frmMain
                         curSNo = s(k).solenoidNo
                         curFlow = s(k).gasBitNum
                         curOpen = s(k).open
-                        For Each c In g_Stations(1).Devices
+                        For Each c In g_Stations.ItemFromAddress(1).Devices
                             Try
                                 If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And curFlow) > 0 Then
                                     result = c.BalvePompWrite(1)
@@ -325,8 +325,8 @@ Partial Public Class frmMain
                         ' comes out longer than SolenoidCount.
                         sql = "1"
                         sql = sql.PadLeft(curSNo, "0")
-                        sql = sql.PadRight(g_Stations(1).SolenoidCount, "0")
-                        result = g_Stations(1).ElectromagneticValveControlWrite(sql)
+                        sql = sql.PadRight(g_Stations.ItemFromAddress(1).SolenoidCount, "0")
+                        result = g_Stations.ItemFromAddress(1).ElectromagneticValveControlWrite(sql)
                         If result <> 0 Then
                             msg = g_ClsAppMessage.GetMessage("Message061")
                             Call WriteLogList(1, msg)
@@ -334,8 +334,8 @@ Partial Public Class frmMain
                         End If
                         ' The station's per-cradle value is used as the low-flow sample counter.
                         ' It restarts at 0 for each gas.
-                        For Each c In g_Stations(1).Devices
-                            g_Stations(1)(c.CradleChannel - 1) = 0
+                        For Each c In g_Stations.ItemFromAddress(1).Devices
+                            g_Stations.ItemFromAddress(1)(c.CradleChannel - 1) = 0
                         Next
                         ' The open window starts before the FlowCheckStartTime sleep, so that wait
                         ' counts toward curOpen. If FlowCheckStartTime is at least curOpen, the
@@ -343,7 +343,7 @@ Partial Public Class frmMain
                         dtEndTime = Now().AddSeconds(curOpen)
                         Thread.Sleep(g_Setting.FlowCheckStartTime * 1000)
                         Do While dtEndTime > Now
-                            For Each c In g_Stations(1).Devices
+                            For Each c In g_Stations.ItemFromAddress(1).Devices
                                 Try
                                     ' A device with a non-zero err is not polled again for this
                                     ' gas.
@@ -362,12 +362,12 @@ Partial Public Class frmMain
                                         ' this gas. For example, with TimeOutB = 3 the device
                                         ' fails on the 4th bad sample.
                                         If c.MiniFlow > c.ADValue.Read.Ch7 Or c.MaxFlow < c.ADValue.Read.Ch7 Then
-                                            Dim lowFlowCount As Short = g_Stations(1)(c.CradleChannel - 1)
+                                            Dim lowFlowCount As Short = g_Stations.ItemFromAddress(1)(c.CradleChannel - 1)
                                             g_AppLog.WriteLine( _
                                                 AppLog.EnumLogMode.RELEASE, _
                                                 "Low Flow (" & c.SerialNo & ") [" & lowFlowCount & "] " & c.MiniFlow & ">" & c.ADValue.Read.Ch7)
-                                            g_Stations(1)(c.CradleChannel - 1) += 1
-                                            If g_Stations(1)(c.CradleChannel - 1) > g_Setting.TimeOutB Then
+                                            g_Stations.ItemFromAddress(1)(c.CradleChannel - 1) += 1
+                                            If g_Stations.ItemFromAddress(1)(c.CradleChannel - 1) > g_Setting.TimeOutB Then
                                                 msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message050"), c.SerialNo, "", "")
                                                 Call WriteLogList(1, msg)
 
@@ -421,7 +421,7 @@ Partial Public Class frmMain
                         ' GX-2009 carries over to later devices on the same gas.
                         Dim nAlarmVal As Single = 50
                         Dim dBumpAlarm As Single = 50
-                        For Each c In g_Stations(1).Devices
+                        For Each c In g_Stations.ItemFromAddress(1).Devices
                             Try
                                 If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And curFlow) > 0 And c.err = 0 Then
                                     msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message067"), c.SerialNo, "", "")
@@ -658,7 +658,7 @@ noissue:
                             ' Detectors that failed on this gas switch to Calibration.
                             ' hasCalibration is never cleared, so it stays True for later gases
                             ' and for ShowResult.
-                            For Each c In g_Stations(1).Devices
+                            For Each c In g_Stations.ItemFromAddress(1).Devices
                                 If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And curFlow) > 0 And c.err = 0 Then
                                     If c.BumpIsFail Then
                                         c.BumpToCal = True
@@ -680,7 +680,7 @@ noissue:
                                 If result <> 0 Then Err.Raise(vbObjectError + 513)
                                 getCalResult(dtCalibTime, db)
                                 s(k).open = curOpen
-                                For Each c In g_Stations(1).Devices
+                                For Each c In g_Stations.ItemFromAddress(1).Devices
                                     If c.Status = BaseDevice.EnumStatus.Calibration And (c.SensorBitNum And curFlow) > 0 And c.err = 0 Then
                                         If c.CalibrationIsFail Then
                                             c.LastStatus = BaseDevice.EnumStatus.CalibrationFail
@@ -702,9 +702,9 @@ noissue:
 
                     result = AirCal(2, CalTimeLength, 0)
                     If result <> 0 Then Err.Raise(vbObjectError + 513)
-                    For i = 1 To g_Stations(1).CradleCount
+                    For i = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
                             If result <> 0 Then
                                 msg = g_ClsAppMessage.GetMessage("Message061")
                                 Call WriteLogList(1, msg)
@@ -715,7 +715,7 @@ noissue:
                     ' All pumps are switched off. Only devices on the last gas still need their
                     ' flammable pattern restored, because earlier gases were restored when they
                     ' ended.
-                    For Each c In g_Stations(1).Devices
+                    For Each c In g_Stations.ItemFromAddress(1).Devices
                         Try
                             result = c.BalvePompWrite(0)
                             If result <> 0 Then
@@ -761,12 +761,12 @@ noissue:
                     ' The write results in this cleanup are ignored.
                     If curSNo Then SolenoidSignal("sigSolenoid" & curSNo, selectedSolenoid)
                     result = AirCal(2, CalTimeLength, 0)
-                    For i = 1 To g_Stations(1).CradleCount
+                    For i = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
                         End If
                     Next
-                    For Each c In g_Stations(1).Devices
+                    For Each c In g_Stations.ItemFromAddress(1).Devices
                         result = c.BalvePompWrite(0)
                         If c.Status = BaseDevice.EnumStatus.Bump Then
                             If c.Model = "GX-2003" Then result = c.FlammablePatternWrite(c.intTmp)
@@ -781,13 +781,13 @@ noissue:
 
             ' Tested devices take the status recorded during the test. err is cleared on every
             ' device for the next run.
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.Bump Then
                     c.Status = c.LastStatus
                     If Not c.BumpIsFail Then
-                        result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.GREEN)
+                        result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.GREEN)
                     Else
-                        result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.RED)
+                        result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.RED)
                     End If
                     Call CheckCalibrationDate(c)
                     c.AutoPowerOffTime = Now.AddSeconds(g_Setting.WaitingTimeForAutoPowerOff)
@@ -807,12 +807,12 @@ noissue:
             msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message571"), g_ClsAppMessage.GetMessage("String064"), "", "")
             Call WriteLogList(1, msg)
 
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.Bump Then
                     ' This puts tested devices back to Standby with an orange LED.
                     c.Status = c.Status.Standby
                     c.AutoPowerOffTime = Now.AddSeconds(g_Setting.WaitingTimeForAutoPowerOff)
-                    result = g_Stations(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(c.CradleChannel, BaseStation.EnumLED.ORANGE)
                 End If
             Next
         Catch ex As Exception
@@ -824,7 +824,7 @@ noissue:
             ' Devices still in Bump with no error are marked -9. A fresh transaction then logs
             ' them, because the run's transaction is already committed.
             Dim bDbConAbort As Boolean = False
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.Bump Then
                     If c.err = 0 Then
                         c.err = -9
@@ -844,7 +844,7 @@ noissue:
                 db = Nothing
             End If
 
-            For Each c In g_Stations(1).Devices
+            For Each c In g_Stations.ItemFromAddress(1).Devices
                 If c.Status = BaseDevice.EnumStatus.BumpError AndAlso c.err <> 0 Then
                     Call CheckCalibrationDate(c)
                     c.AutoPowerOffTime = Now.AddSeconds(g_Setting.WaitingTimeForAutoPowerOff)

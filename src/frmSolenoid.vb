@@ -50,7 +50,6 @@ Public Class frmSolenoid
         m_DvwSolenoid.Table = m_DtbSolenoid
         ' Prevents a blank new row, which keeps grid rows matched to table rows.
         m_DvwSolenoid.AllowNew = False
-        dgdSolenoid.SetDataBinding(m_DvwSolenoid, "")
 
         Dim dgStyle As New DataGridTableStyle
         Dim dgtbStyle As DataGridTextBoxColumn  '2.1.4 New  'Upd 2.1.4
@@ -114,6 +113,8 @@ Public Class frmSolenoid
         ' Marks the loaded rows Unchanged, so UpdateSolenoid writes only rows the operator has
         ' since edited.
         m_DtbSolenoid.AcceptChanges()
+        ' Bound once the rows are in: Mono's DataGrid cannot follow rows added after binding.
+        dgdSolenoid.SetDataBinding(m_DvwSolenoid, "")
 
         Dim gcg As Graphics = Me.CreateGraphics
 
@@ -457,10 +458,10 @@ Public Class frmSolenoid
     End Sub
 
     ''' <summary>
-    ''' The floating combo is hidden whenever the grid scrolls, resizes, is clicked or the form
-    ''' loses focus, so it never covers the wrong cell.
+    ''' The floating combo is hidden whenever the grid scrolls, resizes or the form loses focus, so
+    ''' it never covers the wrong cell. (Not on Click: Mono raises it after the click that showed the combo.)
     ''' </summary>
-    Private Sub dgdSolenoid_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgdSolenoid.Scroll, MyBase.Deactivate, dgdSolenoid.SizeChanged, dgdSolenoid.Click
+    Private Sub dgdSolenoid_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgdSolenoid.Scroll, MyBase.Deactivate, dgdSolenoid.SizeChanged
 
         cmbCylinder.Visible = False
 
@@ -666,8 +667,9 @@ Public Class frmSolenoid
             While rddCylinderReader.Read
                 stCylinder = MakeCylinderString(rddCylinderReader.GetValue(0), rddCylinderReader.GetValue(1), rddCylinderReader.GetValue(2))
                 lblTemp.Text = stCylinder
-                If nWidth < lblTemp.Width Then
-                    nWidth = lblTemp.Width
+                ' PreferredWidth: Mono does not size a label that is on no form.
+                If nWidth < lblTemp.PreferredWidth Then
+                    nWidth = lblTemp.PreferredWidth
                 End If
                 cmbCylinder.Items.Add(stCylinder)
 
@@ -676,7 +678,8 @@ Public Class frmSolenoid
 
             dbCon.Disconnect()
 
-            cmbCylinder.DropDownWidth = nWidth
+            ' At least 1: with no cylinder to offer nothing was measured.
+            cmbCylinder.DropDownWidth = Math.Max(nWidth, 1)
         Finally
             If Not dbCon Is Nothing Then
                 dbCon.Disconnect()

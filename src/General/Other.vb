@@ -335,6 +335,8 @@ Public Class Other
         Dim xColStyle As xDataGridTextBoxColumn
         Dim colSize As Size
 
+        ' A grid filled before it is bound (for Mono's DataGrid) is fitted once bound.
+        If dg.DataSource Is Nothing Then Exit Sub
         i = 0
         For Each colStyle In dg.TableStyles.Item(0).GridColumnStyles
             If colStyle.GetType.FullName = "CalibrationStation.General.xDataGridTextBoxColumn" Then
