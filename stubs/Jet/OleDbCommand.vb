@@ -82,6 +82,10 @@ Namespace Global.System.Data.OleDb
                         ElseIf TypeOf row(i) Is String AndAlso Not declared(i).Contains("CHAR") _
                                AndAlso Not declared(i).Contains("TEXT") AndAlso DateText.IsMatch(CStr(row(i))) Then
                             row(i) = DateTime.Parse(CStr(row(i)), Globalization.CultureInfo.InvariantCulture)
+                        ElseIf TypeOf row(i) Is String AndAlso StoredAsReal(reader, i) Then
+                            ' A number in a text column (a UNION whose first member is text): Jet
+                            ' writes it as CStr does, -4 where SQLite writes -4.0.
+                            row(i) = CStr(Double.Parse(CStr(row(i)), Globalization.CultureInfo.InvariantCulture))
                         End If
                         If m_Rows.Count = 0 Then m_Types(i) = row(i).GetType()
                     End If
@@ -92,6 +96,16 @@ Namespace Global.System.Data.OleDb
                 If m_Types(i) Is GetType(Long) Then m_Types(i) = GetType(Integer)
             Next
         End Sub
+
+        ''' <summary>
+        ''' Whether the current row's value is stored as a REAL: Mono.Data.Sqlite keeps SQLite's
+        ''' storage class of it (Affinity 2) in the column type it looks up per row.
+        ''' </summary>
+        Private Shared Function StoredAsReal(ByVal reader As SqliteDataReader, ByVal ordinal As Integer) As Boolean
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            Dim column As Object = GetType(SqliteDataReader).GetMethod("GetSQLiteType", flags).Invoke(reader, New Object() {ordinal})
+            Return CInt(column.GetType().GetField("Affinity", flags).GetValue(column)) = 2
+        End Function
 
         Public Function Read() As Boolean
             m_Row += 1

@@ -296,9 +296,7 @@ Public Class GasTests
         StationSim.Noise = Nothing
         Assert.Equal({"A0300001 -4 False", "A0300002 -5 False"}, Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, TEST_RESULT, JUDGE FROM T_TESTLOG WHERE SENSOR_NO = 0 ORDER BY SERIAL_NO"))
         Assert.Equal({"True"}, Rows(g_Setting.DataLocation, "SELECT DISTINCT JUDGE FROM T_TESTLOG WHERE SERIAL_NO = 'A0300003' AND TEST_NO <> 0"))
-        ' (The cause is not checked here: under the Jet stand-in the UNION of the results query
-        ' gives the code as "-4.0", which the window shows as SYSTEM ERROR.)
-        Assert.Equal({"0 A0300001 USER", "1 A0300002 USER"}, Listed(result.lvwBump, 3))
+        Assert.Equal({"0 A0300001 USER INSUFFICIENT FLOW", "1 A0300002 USER COMMUNICATION ERROR"}, Listed(result.lvwBump))
         ' Once polled again, the detector taken out is gone from the station.
         Host.WaitUntil(Function() Statuses().Length = 2, 30)
         Assert.Equal({BaseDevice.EnumStatus.BumpError, BaseDevice.EnumStatus.BumpSuccess}, Statuses())
