@@ -115,7 +115,7 @@ Partial Public Class DeviceGX2003
                             ' A 0x1A reply to sub command C counts as success. The reply is
                             ' returned at once with ACK in place of the 0x1A, and the header and
                             ' checksum checks below are not applied to it.
-                            retStr = retStr.Substring(1, chkPos - 1) & ACK & retStr.Substring(chkPos + 1)
+                            retStr = retStr.Substring(0, chkPos) & ACK & retStr.Substring(chkPos + 1)
                             RetCode = EnumErrorCode.ERROR_SUCCESS
                             Return RetCode
                         Else

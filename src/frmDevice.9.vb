@@ -225,7 +225,6 @@ Partial Public Class frmDevice
                             sSQL &= " ,0"
                             sSQL &= " ,0"
                             sSQL &= " ,0"
-                            sSQL &= " ,0"
                             sSQL &= ")"
                             cnSQL.ExecuteSql(sSQL)
                         End If

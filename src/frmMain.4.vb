@@ -270,25 +270,26 @@ Partial Public Class frmMain
                             Case BaseDevice.EnumStatus.CalibrationFail
                                 fHaveStandby = True
                                 Exit Select
-                            Case BaseDevice.EnumStatus.BumpSuccess
+                            Case BaseDevice.EnumStatus.BumpStandby
                                 fHaveBump = True
                                 Exit Select
-                            Case BaseDevice.EnumStatus.CalibrationSuccess
+                            Case BaseDevice.EnumStatus.CalibrationStandby
                                 fHaveCalibration = True
                                 Exit Select
                         End Select
                     Next
 
                     ' The automatic run starts only when three things hold: no device is in
-                    ' Standby, BumpFail or CalibrationFail; at least one is BumpSuccess or
-                    ' CalibrationSuccess; and m_AutoProcessTime has passed. Any other status does
+                    ' Standby, BumpFail or CalibrationFail; at least one is BumpStandby or
+                    ' CalibrationStandby (set when due, CheckBumpAndCalibrationDate); and
+                    ' m_AutoProcessTime has passed. Any other status does
                     ' not block it.
                     If Not (fHaveStandby OrElse (Not fHaveBump AndAlso Not fHaveCalibration) OrElse m_AutoProcessTime > Now) Then
                         ' Cleared before the run so it fires once. It stays off until something
                         ' sets m_EnableAutoProcess again.
                         Me.m_EnableAutoProcess = False
                         ' Bump takes priority. Calibration runs only when no device is in
-                        ' BumpSuccess.
+                        ' BumpStandby.
                         If fHaveBump Then
                             Me.Status = EnumStatus.BUMP
                             Me.m_PollingThreadCommand = "ExecuteAutoBump"
@@ -311,12 +312,8 @@ Partial Public Class frmMain
                 Dim message As String = g_ClsAppMessage.GetMessage("Message000")
                 g_MainForm.WriteLogList(1, message)
             End Try
-            ' The loop exits only here. Clearing m_Polling therefore stops it within about one
-            ' second.
+            ' Clearing m_Polling pauses the checks; only an abort ends the loop.
             System.Threading.Thread.Sleep(1000)
-            If Not Me.m_Polling Then
-                Exit Do
-            End If
         Loop
     End Sub
 

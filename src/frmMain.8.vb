@@ -401,8 +401,8 @@ Continue_For:
                                         Dim Dev9999 As BaseDevice = g_Stations.ItemFromAddress(1).Devices.Item(i - 1)
                                         g_Stations.ItemFromAddress(1).Devices.Remove(i - 1)
                                         Dev9999 = Nothing
-                                        g_Stations.ItemFromAddress(1).CradleStatus(Dev.CradleChannel) = BaseStation.EnumStatus.STS_NORMAL
-                                        g_Stations.ItemFromAddress(1).CradleErrorCount(Dev.CradleChannel) = 0
+                                        g_Stations.ItemFromAddress(1).CradleStatus(Dev.CradleChannel - 1) = BaseStation.EnumStatus.STS_NORMAL
+                                        g_Stations.ItemFromAddress(1).CradleErrorCount(Dev.CradleChannel - 1) = 0
                                         RefreshDeviceList()
                                         buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), SelfNo, CStr(Ch), "")
                                         WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
