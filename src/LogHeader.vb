@@ -310,6 +310,9 @@ Public Class LogHeader
         format.Alignment = StringAlignment.Near
         Dim formatFar As New StringFormat
         formatFar.Alignment = StringAlignment.Far
+#If STUBS Then
+        g_ClsOther.PrintInPoints(e.Graphics)
+#End If
         '罫線の幅を計算する
         Dim rowHeight As Integer = CType(fntHead.GetHeight(e.Graphics) + 2, Integer)
 

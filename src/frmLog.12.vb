@@ -32,6 +32,9 @@ Partial Public Class frmLog
 
             Dim prtFont As System.Drawing.Font = m_fntCalTest
 
+#If STUBS Then
+            g_ClsOther.PrintInPoints(e.Graphics)
+#End If
 
             'StringFormat
             Dim headerFormatLeft As StringFormat = New StringFormat

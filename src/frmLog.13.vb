@@ -101,7 +101,7 @@ Partial Public Class frmLog
                         DelFolder = 4
                     Else
                         Select Case ParentNode.ImageIndex
-                            Case 0, 1, 2, 3
+                            Case 0, 1, 2, 3, 18
                                 DelFolder = 2
                             Case 4
                                 DelFolder = 7

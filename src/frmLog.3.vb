@@ -880,6 +880,8 @@ Partial Public Class frmLog
         Me.Font = CType(resources.GetObject("$this.Font"), System.Drawing.Font)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.ImeMode = CType(resources.GetObject("$this.ImeMode"), System.Windows.Forms.ImeMode)
+        ' F5 is handled by the form (frmHistory_KeyDown) while its controls have the focus.
+        Me.KeyPreview = True
         Me.Location = CType(resources.GetObject("$this.Location"), System.Drawing.Point)
         Me.MaximumSize = CType(resources.GetObject("$this.MaximumSize"), System.Drawing.Size)
         Me.MinimumSize = CType(resources.GetObject("$this.MinimumSize"), System.Drawing.Size)

@@ -493,6 +493,9 @@ Partial Public Class frmLog
             sfLeft.Alignment = StringAlignment.Near                     '左寄せ
             sfRight = New StringFormat
             sfRight.Alignment = StringAlignment.Far                     '右寄せ
+#If STUBS Then
+            g_ClsOther.PrintInPoints(e.Graphics)
+#End If
 
             ' Row pitch is one line of the data font plus 2 units.
             RowHeight = fntData.GetHeight(e.Graphics) + 2               'ROW幅(line feed + 2前後の間隔)

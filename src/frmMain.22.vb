@@ -62,11 +62,7 @@ Partial Public Class frmMain
             penFooter = New Pen(Color.Black, 0.5)
 
 #If STUBS Then
-            ' Mono prints text at coordinates taken as points whatever the page unit, so the rows,
-            ' clipped to boxes in hundredths of an inch, vanish: in points scaled to hundredths
-            ' both agree. Mono hands every page the same Graphics, hence no ScaleTransform.
-            e.Graphics.PageUnit = GraphicsUnit.Point
-            e.Graphics.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
+            g_ClsOther.PrintInPoints(e.Graphics)
 #End If
 
             ' Data Font Define

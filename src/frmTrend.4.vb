@@ -472,7 +472,10 @@ Partial Public Class frmTrend
 
         pnlList.Dock = DockStyle.Top
         pnlList.Height = pnlListAndGraph.Height / 2
+        ' Mono keeps the splitter's height when it is docked Top; Windows gives it its thickness.
+        Dim thickness As Integer = Math.Min(splGraph.Width, splGraph.Height)
         splGraph.Dock = DockStyle.Top
+        splGraph.Height = thickness
         pnlGraph.Dock = DockStyle.Fill
 
         splGraph.SendToBack()
@@ -486,7 +489,9 @@ Partial Public Class frmTrend
 
         pnlGraph.Dock = DockStyle.Top
         pnlGraph.Height = pnlListAndGraph.Height / 2
+        Dim thickness As Integer = Math.Min(splGraph.Width, splGraph.Height)
         splGraph.Dock = DockStyle.Top
+        splGraph.Height = thickness
         pnlList.Dock = DockStyle.Fill
 
         splGraph.SendToBack()

@@ -473,6 +473,9 @@ Partial Public Class frmTrend
             Dim The_Pen As New Pen(Color.Black, 1)
             Dim The_PenHeader As New Pen(Color.Black, 2)
             Dim The_Font As Font = Me.Font
+#If STUBS Then
+            g_ClsOther.PrintInPoints(e.Graphics)
+#End If
 
             ' Line height
             Dim The_LinesPerPage As Integer

@@ -56,12 +56,23 @@ Partial Public Class frmTrend
 
             lblPrint = m_Graph.MarginTop
             m_Graph.MarginTop = 500
+#If STUBS Then
+            ' Mono prints text at coordinates taken as points (see Other.PrintInPoints), and the
+            ' graph resets any transform: it is drawn in points, the header below as PrintInPoints.
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            m_Graph.Height = CInt(m_Graph.Height * 0.72)
+            m_Graph.Width = CInt(m_Graph.Width * 0.72)
+            m_Graph.MarginTop = 360
+#End If
 
             DrawGraph(True)
 
             ' Clears any transform DrawGraph left on the page, so the header text is placed in
             ' plain page coordinates.
             e.Graphics.ResetTransform()
+#If STUBS Then
+            g_ClsOther.PrintInPoints(e.Graphics)
+#End If
 
             sfLeft = New System.Drawing.StringFormat
 

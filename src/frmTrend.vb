@@ -112,6 +112,7 @@ Partial Public Class frmTrend
     Const PS_USERSTYLE As Integer = 7
     Const PS_ALTERNATE As Integer = 8
 
+#If Not STUBS Then
     ''' <summary>
     ''' Each hdc must be a device context handle, for example from Graphics.GetHdc. It has to be
     ''' released before that Graphics draws again. Rectangle leaves out its right and bottom edges.
@@ -128,6 +129,7 @@ Partial Public Class frmTrend
     ''' device context. Handles from GetStockObject must not be deleted.
     ''' </summary>
     Private Declare Function CreatePen Lib "gdi32.dll" (ByVal nPenStyle As Integer, ByVal nWidth As Integer, ByVal crColor As Integer) As Integer
+#End If
 #End Region
 
     Private Const TYPE_EVENT As Integer = -1

@@ -556,10 +556,9 @@ Public Module mdlCalibrationStation
 
             While oleDBRead.Read()
 
-                ' The array grows for every row, but only rows with a folder fill a slot. If the
-                ' final row has no folder, the last element stays Nothing.
-                ReDim Preserve filePath(fileCount)
+                ' Only rows with a folder have a trend file, and only they get a slot.
                 If g_ClsStringHandler.DBNull2NullStr(oleDBRead.GetValue(0)) <> "" Then
+                    ReDim Preserve filePath(fileCount)
                     ' With DataLocation "C:\Data\CStationLog.mdb", folder "F1" and SAM_ID 12, the
                     ' path is "C:\Data\CStationLog_Trend\F1\12.Dat".
                     filePath(fileCount) = g_ClsStringHandler.GetMainFileName(g_Setting.DataLocation) & _

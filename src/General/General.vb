@@ -907,8 +907,8 @@ Public Class Graph
         ' - 將 graphics 起始座標設定為最小 X, Y軸值 所對用的座標
         m_Graphics.TranslateTransform(CInt((0 - minX) * dataX), CInt((0 - minY) * dataY))
 
-        ' The Label is never shown. AutoSize sizes it to the first X label in this font, and that
-        ' width sets label spacing and centring.
+        ' The Label is never shown. Its preferred width, that of the first X label in this font,
+        ' sets label spacing and centring (Mono leaves an AutoSize label that is never laid out 0 wide).
         lbl = New Label
         lbl.Visible = False
         lbl.Font = m_Font
@@ -927,7 +927,7 @@ Public Class Graph
             ' -Int(-x) rounds up. The result is how many plotted points one label needs: a label
             ' 60 px wide over a 25 px gap between the first two points gives 2.4, so every third
             ' point is labelled.
-            intervalX = -Int(-(lbl.Width / (m_DataX(idx2) * dataX - m_DataX(idx1) * dataX)))
+            intervalX = -Int(-(lbl.PreferredWidth / (m_DataX(idx2) * dataX - m_DataX(idx1) * dataX)))
             Exit For
         Next idx2
         ' With fewer than two such entries, or a ratio below 1, every point is labelled.
@@ -951,7 +951,7 @@ Public Class Graph
                     ' - 畫橫線
                     m_Graphics.DrawLine(m_Pen, diaplayX, minY * dataY, diaplayX, maxY * dataY)
                     ' Every label is centred using the first label's width.
-                    diaplayX = CInt(diaplayX - lbl.Width / 2)
+                    diaplayX = CInt(diaplayX - lbl.PreferredWidth / 2)
                     ' - 畫刻度值
                     m_Graphics.DrawString(m_DataXLabel(lidx), m_Font, m_Brush, diaplayX, minY * dataY + 5)
                 End If

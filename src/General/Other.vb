@@ -104,6 +104,18 @@ Public Class Other
         Return Nothing
     End Function
 
+#If STUBS Then
+    ''' <summary>
+    ''' Mono prints text at coordinates taken as points whatever the page unit, so text placed in
+    ''' hundredths of an inch parts from the lines and boxes: in points scaled to hundredths of an
+    ''' inch both agree. Mono hands every page the same Graphics, hence no ScaleTransform.
+    ''' </summary>
+    Public Sub PrintInPoints(ByVal g As Graphics)
+        g.PageUnit = GraphicsUnit.Point
+        g.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
+    End Sub
+#End If
+
     Public Function ExistPrinter(ByVal checkPrinterName As String) As Boolean
         Dim printerName As String
         For Each printerName In System.Drawing.Printing.PrinterSettings.InstalledPrinters

@@ -44,6 +44,8 @@ Public Module Host
                 If Directory.Exists(Path.Combine(Folder, name)) Then Directory.Delete(Path.Combine(Folder, name), True)
             Next
         End If
+        ' Mono's file dialog opens on the desktop folder and stops at a message box where it is missing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim info As New ProcessStartInfo("mono", "--debug """ & Path.Combine(Folder, "CalibrationStation.Tests.exe") & """ " & body & " " & args)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
@@ -76,6 +78,8 @@ Public Module Host
         m_Main.IsBackground = True
         m_Main.Start()
         WaitUntil(Function() g_MainForm IsNot Nothing AndAlso g_MainForm.IsHandleCreated AndAlso g_MainForm.Visible, 60)
+        ' The window thread takes this only once its Load handler (which starts polling) is done.
+        Ui(Sub() g_MainForm.Update())
     End Sub
 
     ''' <summary>Closes the main window (answering its confirmation) and waits for Sub Main to end.</summary>
@@ -117,6 +121,44 @@ Public Module Host
     Public Sub Station(ByVal ParamArray lines As String())
         File.WriteAllLines(Path.Combine(Folder, "station.txt"), lines)
     End Sub
+
+    ''' <summary>The printer is CUPS's PDF queue: .ci/run sets it up, else it is set up here (as root).</summary>
+    Public Sub Printer()
+        Assert.Equal("", Shell("lpstat -p PDF >/dev/null 2>&1 || { pgrep -x cupsd >/dev/null || /usr/sbin/cupsd; " & _
+            "for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done; " & _
+            "lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd; } >/dev/null 2>&1; lpstat -p PDF >/dev/null 2>&1 || echo no PDF queue"))
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a print button (OK to its question) and gives the text, spaces removed, of the PDF
+    ''' that cups-pdf writes into $HOME/PDF holding marker; pages are parted by form feeds.
+    ''' </summary>
+    Public Function Printed(ByVal click As Action, ByVal marker As String) As String
+        Dim pdfFolder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim pdfs As Func(Of String()) = Function() If(Directory.Exists(pdfFolder), Directory.GetFiles(pdfFolder, "*.pdf"), New String() {})
+        Dim before As String() = pdfs()
+        Ui(click)
+        Dim text As String = Nothing
+        WaitUntil(Function()
+                      For Each pdf As String In pdfs().Except(before)
+                          Dim t As String = Shell("pdftotext -layout '" & pdf & "' - 2>/dev/null").Replace(" ", "")
+                          If t.Contains(marker) Then text = t
+                      Next
+                      Return text IsNot Nothing
+                  End Function, 60)
+        Return text
+    End Function
+
+    Public Function Shell(ByVal command As String) As String
+        Dim info As New ProcessStartInfo("bash", "-c """ & command.Replace("""", "\""") & """")
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        Using p As Process = Process.Start(info)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
 
     Private Sub AnswerDialogs()
         Do Until m_Stop

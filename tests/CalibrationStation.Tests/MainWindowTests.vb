@@ -30,10 +30,7 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub PrintGivesPdfPages()
-        ' The printer is CUPS's PDF queue; .ci/run sets it up, else it is set up here (as root).
-        Assert.Equal("", Shell("lpstat -p PDF >/dev/null 2>&1 || { pgrep -x cupsd >/dev/null || /usr/sbin/cupsd >/dev/null 2>&1; " & _
-            "for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done; " & _
-            "lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd; } 2>&1; lpstat -p PDF >/dev/null 2>&1 || echo no PDF queue"))
+        Host.Printer()
         Host.Run("MainWindowTests.Print")
     End Sub
 
@@ -159,18 +156,8 @@ Public Class MainWindowTests
         ' More devices than a page holds; cups-pdf writes the pages into $HOME/PDF.
         AddDevices(60)
         g_Setting.Printer = "PDF"
-        Dim folder As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
-        Dim before As String() = If(Directory.Exists(folder), Directory.GetFiles(folder), New String() {})
         Host.Ui(Sub() g_MainForm.rdoDetails.PerformClick())
-        Host.Ui(Sub() g_MainForm.btnPrint.PerformClick())
-        Dim pages As String() = Nothing
-        Host.WaitUntil(Function()
-                           For Each pdf As String In If(Directory.Exists(folder), Directory.GetFiles(folder, "*.pdf"), New String() {}).Except(before)
-                               Dim text As String = Shell("pdftotext -layout '" & pdf & "' - 2>/dev/null").Replace(" ", "")
-                               If text.Contains("T0000060") Then pages = text.Split(ChrW(12))
-                           Next
-                           Return pages IsNot Nothing
-                       End Function, 60)
+        Dim pages As String() = Host.Printed(Sub() g_MainForm.btnPrint.PerformClick(), "T0000060").Split(ChrW(12))
         Assert.Contains("Devicelist", pages(0))
         Assert.Contains("1/2", pages(0))
         Assert.Contains("SerialNo.", pages(0))
@@ -286,14 +273,4 @@ Public Class MainWindowTests
     End Sub
 
     ''' <summary>Runs a bash command line and gives its output.</summary>
-    Private Shared Function Shell(ByVal command As String) As String
-        Dim info As New ProcessStartInfo("bash", "-c """ & command.Replace("""", "\""") & """")
-        info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        Using p As Process = Process.Start(info)
-            Dim output As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return output
-        End Using
-    End Function
 End Class
