@@ -198,7 +198,7 @@ Public Class ConfigTests
         Host.FileName = made
         Host.Ui(Sub() cfg.btnCreate.PerformClick())
         Assert.Equal(g_ClsAppMessage.GetMessage("Message010"), Host.Messages.Last())
-        Assert.Equal("10|0", Rows(made, "SELECT (SELECT COUNT(*) FROM M_SENSOR) || '|' || COUNT(*) FROM T_DEVICE").Single())
+        Assert.Equal("10|0", Host.Rows(made, "SELECT (SELECT COUNT(*) FROM M_SENSOR) || '|' || COUNT(*) FROM T_DEVICE").Single())
         ' Chosen with Browse and checked when the box is left; it takes effect at the next start.
         Host.FileName = made
         Host.Ui(Sub()
@@ -248,7 +248,7 @@ Public Class ConfigTests
         Host.WaitUntil(Function() Host.Messages.Contains(g_ClsAppMessage.GetMessage("Message046")), 30)
         ' Renumbered from 1 in the order of the old IDs, with every table and the trend files.
         For Each table As String In {"T_DEVICE", "T_SENSOR", "T_CALLOG", "T_TESTLOG", "T_LOG_HEAD", "T_LOG", "T_EVENTLOG"}
-            Assert.Equal({"1|IMP00003", "2|IMP00007"}, Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table & " ORDER BY ID"))
+            Assert.Equal({"1|IMP00003", "2|IMP00007"}, Host.Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table & " ORDER BY ID"))
         Next
         Assert.Equal("IMP00007", File.ReadAllText(Path.Combine(Application.StartupPath, "CStationLog_Trend", "IMP00007", "IV1.Dat")))
         Assert.Equal(2, Host.Ui(Function() cfg.lvwDevice.Items.Count))
@@ -290,10 +290,10 @@ Public Class ConfigTests
                 End Sub)
         Host.WaitUntil(Function() Host.Messages.Contains(g_ClsAppMessage.GetMessage("Message047")), 30)
         For Each table As String In {"T_DEVICE", "T_SENSOR", "T_CALLOG", "T_TESTLOG", "T_LOG_HEAD", "T_LOG", "T_EVENTLOG"}
-            Assert.Equal({"1|EXP00001"}, Rows(exported, "SELECT ID || '|' || SERIAL_NO FROM " & table))
-            Assert.Equal({"2|EXP00002"}, Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table))
+            Assert.Equal({"1|EXP00001"}, Host.Rows(exported, "SELECT ID || '|' || SERIAL_NO FROM " & table))
+            Assert.Equal({"2|EXP00002"}, Host.Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table))
         Next
-        Assert.Equal("10", Rows(exported, "SELECT COUNT(*) FROM M_SENSOR").Single())
+        Assert.Equal("10", Host.Rows(exported, "SELECT COUNT(*) FROM M_SENSOR").Single())
         Assert.True(File.Exists(Path.Combine(Out, "exp_Trend", "EXP00001", "IV1.Dat")))
         Assert.False(File.Exists(Path.Combine(Application.StartupPath, "CStationLog_Trend", "EXP00001", "IV1.Dat")))
         Assert.True(File.Exists(Live & ".old"))
@@ -351,19 +351,7 @@ Public Class ConfigTests
 
     ''' <summary>A single value of the system database, as text.</summary>
     Private Shared Function Sys(ByVal sql As String) As String
-        Return Rows(g_SysDataLocation, sql).Single()
-    End Function
-
-    Private Shared Function Rows(ByVal dbFile As String, ByVal sql As String) As String()
-        Dim db As New General.OleDbCon(dbFile, "", 1000, 10)
-        Dim values As New List(Of String)
-        Dim rd = db.SelectSql(sql)
-        While rd.Read()
-            values.Add(CStr(rd.GetValue(0)))
-        End While
-        rd.Close()
-        db.Disconnect()
-        Return values.ToArray()
+        Return Host.Rows(g_SysDataLocation, sql).Single()
     End Function
 
     ''' <summary>

@@ -71,7 +71,7 @@ Public Class GasTests
                     form.btnApply.Focus()
                     form.btnApply.PerformClick()
                 End Sub)
-        Assert.Equal({"0", "1", "-1"}, Rows(g_SysDataLocation, "SELECT CYLINDERNO FROM T_SOLENOID WHERE SOLENOIDNO <= 3 ORDER BY SOLENOIDNO"))
+        Assert.Equal({"0", "1", "-1"}, Host.Rows(g_SysDataLocation, "SELECT CYLINDERNO FROM T_SOLENOID WHERE SOLENOIDNO <= 3 ORDER BY SOLENOIDNO"))
         ' Air is green; a cylinder that expires within CylinderWillExpireNotice days is orange.
         Assert.Equal({Signal.EnumSignal.GREEN, Signal.EnumSignal.ORANGE, Signal.EnumSignal.OFF}, _
                      Host.Ui(Function() {g_MainForm.sigSolenoid1.Status, g_MainForm.sigSolenoid2.Status, g_MainForm.sigSolenoid3.Status}))
@@ -84,7 +84,7 @@ Public Class GasTests
                     form.btnOK.PerformClick()
                 End Sub)
         Assert.False(Host.Ui(Function() form.Visible))
-        Assert.Equal({"0", "-1", "1"}, Rows(g_SysDataLocation, "SELECT CYLINDERNO FROM T_SOLENOID WHERE SOLENOIDNO <= 3 ORDER BY SOLENOIDNO"))
+        Assert.Equal({"0", "-1", "1"}, Host.Rows(g_SysDataLocation, "SELECT CYLINDERNO FROM T_SOLENOID WHERE SOLENOIDNO <= 3 ORDER BY SOLENOIDNO"))
         Assert.Equal({Signal.EnumSignal.OFF, Signal.EnumSignal.ORANGE}, Host.Ui(Function() {g_MainForm.sigSolenoid2.Status, g_MainForm.sigSolenoid3.Status}))
         ' The air line keeps its cylinder.
         Host.Ui(Sub() g_MainForm.btnSolenoids.PerformClick())
@@ -114,9 +114,9 @@ Public Class GasTests
                 End Sub)
         Close(detail, Sub() detail.btnOK.PerformClick())
         Assert.Equal({"1 4-gas mix HC/OXY/H2S/CO True False L1 " & Today.AddDays(5)}, _
-                     Rows(g_SysDataLocation, "SELECT CYLINDERNO, NAME, BUMP, CALIBRATION, LOTNO, EXPERATION FROM T_CYLINDER WHERE CYLINDERNO > 0"))
+                     Host.Rows(g_SysDataLocation, "SELECT CYLINDERNO, NAME, BUMP, CALIBRATION, LOTNO, EXPERATION FROM T_CYLINDER WHERE CYLINDERNO > 0"))
         Assert.Equal({"CO ppm 50", "H2S ppm 25", "HC %LEL 50", "OXY vol% 12", "SO2 ppm 5"}, _
-                     Rows(g_SysDataLocation, "SELECT SYMBOL, UNIT, CONCENTRATION FROM R_GAS WHERE CYLINDERNO = 1 ORDER BY SYMBOL"))
+                     Host.Rows(g_SysDataLocation, "SELECT SYMBOL, UNIT, CONCENTRATION FROM R_GAS WHERE CYLINDERNO = 1 ORDER BY SYMBOL"))
         Assert.Equal(Color.Orange, Host.Ui(Function() list.lvwCylinder.Items(0).BackColor))
         ' Edit loads what was saved; expired, the row turns red.
         Host.Ui(Sub() list.lvwCylinder.Items(0).Selected = True)
@@ -129,7 +129,7 @@ Public Class GasTests
                     detail.dtpExperation.Value = Today.AddDays(-1)
                 End Sub)
         Close(detail, Sub() detail.btnOK.PerformClick())
-        Assert.Equal({"True " & Today.AddDays(-1)}, Rows(g_SysDataLocation, "SELECT CALIBRATION, EXPERATION FROM T_CYLINDER WHERE CYLINDERNO = 1"))
+        Assert.Equal({"True " & Today.AddDays(-1)}, Host.Rows(g_SysDataLocation, "SELECT CALIBRATION, EXPERATION FROM T_CYLINDER WHERE CYLINDERNO = 1"))
         Assert.Equal(Color.Red, Host.Ui(Function() list.lvwCylinder.Items(0).BackColor))
         ' Delete is refused while a solenoid holds the cylinder, and done when none does.
         Dim sys As New General.OleDbCon(g_SysDataLocation, "", 1000, 10)
@@ -159,7 +159,7 @@ Public Class GasTests
         Dim result As frmStatus = Results()
         Assert.Equal({"A0300001 1 50 50 True", "A0300001 2 12 12 True", "A0300001 3 10 -1 False", _
                       "B0900001 1 50 50 True", "B0900001 2 12 12 True", "B0900001 3 40 50 True"}, _
-                     Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 ORDER BY SERIAL_NO, SENSOR_NO"))
+                     Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 ORDER BY SERIAL_NO, SENSOR_NO"))
         Assert.Equal({"0 A0300001 USER H2S(ppm)"}, Listed(result.lvwCal))
         Assert.Equal({BaseDevice.EnumStatus.CalibrationFail, BaseDevice.EnumStatus.CalibrationSuccess}, Statuses())
         ' Read back: under the gas again the detector now shows the cylinder's 50.
@@ -183,9 +183,9 @@ Public Class GasTests
         Dim result As frmStatus = Results()
         Assert.Equal({"A0300001 1 50 50 True 30", "A0300001 2 12 12 True 30", "A0300001 3 15 25 False 30", _
                       "B0900001 1 50 50 True 30", "B0900001 2 12 12 True 30", "B0900001 3 36 50 True 30"}, _
-                     Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, TEST_RESULT, CONCENTRATION, JUDGE, THRESHOLD FROM T_TESTLOG WHERE TEST_NO <> 0 ORDER BY SERIAL_NO, SENSOR_NO"))
+                     Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, TEST_RESULT, CONCENTRATION, JUDGE, THRESHOLD FROM T_TESTLOG WHERE TEST_NO <> 0 ORDER BY SERIAL_NO, SENSOR_NO"))
         Assert.Equal({"0 A0300001 USER H2S(ppm)"}, Listed(result.lvwBump))
-        Assert.Equal({"A0300001 3 15 25 True"}, Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 AND SENSOR_NO = 3"))
+        Assert.Equal({"A0300001 3 15 25 True"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 AND SENSOR_NO = 3"))
         Assert.Equal(0, Host.Ui(Function() result.lvwCal.Items.Count))
         Assert.Equal({BaseDevice.EnumStatus.CalibrationSuccess, BaseDevice.EnumStatus.BumpSuccess}, Statuses())
     End Sub
@@ -202,7 +202,7 @@ Public Class GasTests
         Dim docked As Date = Now
         Host.Station("C1 " & GX2003, "S2 HC=50 OXY=12.0 H2S=25 CO=50")
         Dim result As frmStatus = Results()
-        Assert.Equal({"1 True", "2 True", "3 True"}, Rows(g_Setting.DataLocation, "SELECT SENSOR_NO, JUDGE FROM T_TESTLOG WHERE TEST_DATE_PC >= " & log.Val2SqlStr(docked) & " ORDER BY SENSOR_NO"))
+        Assert.Equal({"1 True", "2 True", "3 True"}, Host.Rows(g_Setting.DataLocation, "SELECT SENSOR_NO, JUDGE FROM T_TESTLOG WHERE TEST_DATE_PC >= " & log.Val2SqlStr(docked) & " ORDER BY SENSOR_NO"))
         Assert.Equal(0, Host.Ui(Function() result.lvwBump.Items.Count))
         Assert.Equal({BaseDevice.EnumStatus.BumpSuccess}, Statuses())
     End Sub
@@ -215,7 +215,7 @@ Public Class GasTests
         Assert.Equal(g_ClsAppMessage.GetMessage("Message572"), Host.Messages.Last())
         Host.WaitUntil(Function() Host.Ui(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY), 30)
         Assert.Equal({BaseDevice.EnumStatus.Standby}, Statuses())
-        Assert.Empty(Rows(g_Setting.DataLocation, "SELECT SERIAL_NO FROM T_TESTLOG"))
+        Assert.Empty(Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO FROM T_TESTLOG"))
         Assert.False(Host.Ui(Function() g_MainForm.OwnedForms.OfType(Of frmStatus)().Any()))
         ' The station is free again: the next bump test runs to its end.
         Run(g_MainForm.btnBump, "A0300001")
@@ -294,8 +294,8 @@ Public Class GasTests
         Run(g_MainForm.btnBump, "A0300001", "A0300002", "A0300003")
         Dim result As frmStatus = Results()
         StationSim.Noise = Nothing
-        Assert.Equal({"A0300001 -4 False", "A0300002 -5 False"}, Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, TEST_RESULT, JUDGE FROM T_TESTLOG WHERE SENSOR_NO = 0 ORDER BY SERIAL_NO"))
-        Assert.Equal({"True"}, Rows(g_Setting.DataLocation, "SELECT DISTINCT JUDGE FROM T_TESTLOG WHERE SERIAL_NO = 'A0300003' AND TEST_NO <> 0"))
+        Assert.Equal({"A0300001 -4 False", "A0300002 -5 False"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, TEST_RESULT, JUDGE FROM T_TESTLOG WHERE SENSOR_NO = 0 ORDER BY SERIAL_NO"))
+        Assert.Equal({"True"}, Host.Rows(g_Setting.DataLocation, "SELECT DISTINCT JUDGE FROM T_TESTLOG WHERE SERIAL_NO = 'A0300003' AND TEST_NO <> 0"))
         Assert.Equal({"0 A0300001 USER INSUFFICIENT FLOW", "1 A0300002 USER COMMUNICATION ERROR"}, Listed(result.lvwBump))
         ' Once polled again, the detector taken out is gone from the station.
         Host.WaitUntil(Function() Statuses().Length = 2, 30)
@@ -392,23 +392,6 @@ Public Class GasTests
     ''' <summary>The rows of a list: its texts, space separated.</summary>
     Private Shared Function Listed(ByVal list As ListView, Optional ByVal columns As Integer = 4) As String()
         Return Host.Ui(Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(" ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Take(columns).Select(Function(s) s.Text))).ToArray())
-    End Function
-
-    ''' <summary>The rows a query gives: the values of each, space separated.</summary>
-    Private Shared Function Rows(ByVal database As String, ByVal sql As String) As String()
-        Dim con As New General.OleDbCon(database, "", 1000, 10)
-        Dim result As New List(Of String)
-        Dim reader = con.SelectSql(sql)
-        Do While reader.Read()
-            Dim values(reader.FieldCount - 1) As String
-            For i As Integer = 0 To reader.FieldCount - 1
-                values(i) = CStr(reader.GetValue(i))
-            Next
-            result.Add(String.Join(" ", values))
-        Loop
-        reader.Close()
-        con.Disconnect()
-        Return result.ToArray()
     End Function
 
     ''' <summary>A frame's checksum: the low byte of minus the sum of its characters, in hex.</summary>

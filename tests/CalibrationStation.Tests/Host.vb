@@ -160,6 +160,24 @@ Public Module Host
         End Using
     End Function
 
+    ''' <summary>The rows a query gives: the values of each, space separated.</summary>
+    Public Function Rows(ByVal database As String, ByVal sql As String) As String()
+        Dim con As New General.OleDbCon(database, "", 1000, 10)
+        Dim result As New List(Of String)
+        Dim reader = con.SelectSql(sql)
+        Do While reader.Read()
+            Dim values(reader.FieldCount - 1) As String
+            For i As Integer = 0 To reader.FieldCount - 1
+                values(i) = CStr(reader.GetValue(i))
+            Next
+            result.Add(String.Join(" ", values))
+        Loop
+        reader.Close()
+        con.Disconnect()
+        Return result.ToArray()
+    End Function
+
+
     Private Sub AnswerDialogs()
         Do Until m_Stop
             Threading.Thread.Sleep(300)

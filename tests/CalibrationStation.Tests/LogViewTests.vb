@@ -49,7 +49,7 @@ Public Class LogViewTests
         ' A group lists its children; a month lists its logs, as stored.
         Assert.Equal({"Alarm log", "Event", "Interval log", "Bump test"}, Column(log.lvwHistory, 0))
         Node(log, "A03000002", "Interval log", "")
-        Dim heads As String() = Rows(g_Setting.DataLocation, "SELECT SAM_COUNT FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'A03000002%' AND TYPE = '0' AND SENSOR_NO = 1 ORDER BY SAM_DATE")
+        Dim heads As String() = Host.Rows(g_Setting.DataLocation, "SELECT SAM_COUNT FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'A03000002%' AND TYPE = '0' AND SENSOR_NO = 1 ORDER BY SAM_DATE")
         Assert.Equal(heads, Column(log.lvwHistory, 6))
         Assert.Equal({"A03000002"}, Column(log.lvwHistory, 1).Distinct())
         ' A log's detail: its header and sensors.
@@ -100,7 +100,7 @@ Public Class LogViewTests
         ' Closed, the window keeps its grouping in M_RIGHTUSE.
         Host.Ui(Sub() log.btnClose.PerformClick())
         Assert.Equal({"frmLog_chkSerialNo 0", "frmLog_chkStationID 0", "frmLog_chkUserID 0", "frmLog_rdbType -1"}, _
-                     Rows(g_SysDataLocation, "SELECT [OBJECT], ADMIN FROM M_RIGHTUSE WHERE [OBJECT] LIKE 'frmLog%' ORDER BY [OBJECT]"))
+                     Host.Rows(g_SysDataLocation, "SELECT [OBJECT], ADMIN FROM M_RIGHTUSE WHERE [OBJECT] LIKE 'frmLog%' ORDER BY [OBJECT]"))
     End Sub
 
     Public Shared Sub Trend()
@@ -112,7 +112,7 @@ Public Class LogViewTests
         ' An interval trend from T_LOG: the samples and the alarm events.
         Dim trend As frmTrend = OpenTrend(log, "A03000002", "Interval log")
         Dim graph As General.Graph = CType(GetType(frmTrend).GetField("m_Graph", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(trend), General.Graph)
-        Dim samples As String = Rows(g_Setting.DataLocation, "SELECT COUNT(*) FROM T_LOG WHERE SERIAL_NO LIKE 'A03000002%' AND SAM_ID LIKE 'IV%' AND SENSOR_NO = 1")(0)
+        Dim samples As String = Host.Rows(g_Setting.DataLocation, "SELECT COUNT(*) FROM T_LOG WHERE SERIAL_NO LIKE 'A03000002%' AND SAM_ID LIKE 'IV%' AND SENSOR_NO = 1")(0)
         Dim all As Integer = Host.Ui(Function() trend.lvwLogList.Items.Count)
         Host.Ui(Sub() trend.chkOnlyEvent.Checked = True)
         Dim events As Integer = Host.Ui(Function() trend.lvwLogList.Items.Count)
@@ -214,8 +214,8 @@ Public Class LogViewTests
         Download()
         g_Setting.Printer = "PDF"
         Dim log As frmLog = OpenLog()
-        Dim calibrated As String = Format(CDate(Rows(g_Setting.DataLocation, "SELECT MAX(CAL_DATE_PC) FROM T_CALLOG")(0)), "G").Replace(" ", "")
-        Dim tested As String = Format(CDate(Rows(g_Setting.DataLocation, "SELECT MAX(TEST_DATE) FROM T_TESTLOG")(0)), "G").Replace(" ", "")
+        Dim calibrated As String = Format(CDate(Host.Rows(g_Setting.DataLocation, "SELECT MAX(CAL_DATE_PC) FROM T_CALLOG")(0)), "G").Replace(" ", "")
+        Dim tested As String = Format(CDate(Host.Rows(g_Setting.DataLocation, "SELECT MAX(TEST_DATE) FROM T_TESTLOG")(0)), "G").Replace(" ", "")
         ' The report of a detector: its calibrations and bump tests, a row each with the gases.
         Node(log, "A03000002")
         Dim report As String = Host.Printed(Sub() log.btnReport.PerformClick(), "Calibration/bumptestreport")
@@ -253,7 +253,7 @@ Public Class LogViewTests
         Dock(GAS, "C3 GX-2003 A03000002", "C5 GX-2009 B09000001")
         Download()
         Dim log As frmLog = OpenLog()
-        Dim heads As Func(Of Integer) = Function() CInt(Rows(g_Setting.DataLocation, "SELECT COUNT(*) FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'B09000001%'")(0))
+        Dim heads As Func(Of Integer) = Function() CInt(Host.Rows(g_Setting.DataLocation, "SELECT COUNT(*) FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'B09000001%'")(0))
         Dim files As Func(Of Integer) = Function() Directory.GetFiles(Path.Combine(Application.StartupPath, "CStationLog_Trend"), "*.Dat", SearchOption.AllDirectories).Length
         Dim before As Integer() = {heads(), files()}
         Assert.True(before(0) > 0 AndAlso before(1) > 0)
@@ -271,8 +271,8 @@ Public Class LogViewTests
         Host.Ui(Sub() log.lvwHistory.Items(0).Selected = True)
         Password(log, Sub() log.mniDeleteList.PerformClick(), "admin")
         Host.WaitUntil(Function() Host.Ui(Function() log.lvwHistory.Items.Count) = kept.Length, 30)
-        Assert.Equal(kept, Rows(g_Setting.DataLocation, "SELECT DISTINCT SAM_ID FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'A03000002%' AND TYPE = '0' ORDER BY SAM_ID"))
-        Assert.Equal(kept, Rows(g_Setting.DataLocation, "SELECT DISTINCT SAM_ID FROM T_LOG WHERE SERIAL_NO LIKE 'A03000002%' AND SAM_ID LIKE 'IV%' ORDER BY SAM_ID"))
+        Assert.Equal(kept, Host.Rows(g_Setting.DataLocation, "SELECT DISTINCT SAM_ID FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'A03000002%' AND TYPE = '0' ORDER BY SAM_ID"))
+        Assert.Equal(kept, Host.Rows(g_Setting.DataLocation, "SELECT DISTINCT SAM_ID FROM T_LOG WHERE SERIAL_NO LIKE 'A03000002%' AND SAM_ID LIKE 'IV%' ORDER BY SAM_ID"))
         Assert.DoesNotContain("A system error occurred.", Host.Messages)
     End Sub
 
@@ -417,23 +417,6 @@ Public Class LogViewTests
         Host.Ui(Sub() button.PerformClick())
         Assert.True(File.Exists(name))
     End Sub
-
-    ''' <summary>The rows of a query, fields joined by a space.</summary>
-    Private Shared Function Rows(ByVal database As String, ByVal query As String) As String()
-        Dim db As New General.OleDbCon(database, "", 1000, 10)
-        Dim list As New List(Of String)
-        Dim reader = db.SelectSql(query)
-        Do While reader.Read()
-            Dim values(reader.FieldCount - 1) As String
-            For i As Integer = 0 To reader.FieldCount - 1
-                values(i) = CStr(reader.GetValue(i))
-            Next
-            list.Add(String.Join(" ", values))
-        Loop
-        reader.Close()
-        db.Disconnect()
-        Return list.ToArray()
-    End Function
 
     Private Shared Sub Sql(ByVal database As String, ByVal ParamArray statements As String())
         Dim db As New General.OleDbCon(database, "", 1000, 10)
