@@ -203,7 +203,7 @@ Public Class ConfigTests
         Host.FileName = made
         Host.Ui(Sub()
                     cfg.btnRef.PerformClick()
-                    Raise(cfg.txtLocation, "OnValidated")
+                    Host.Raise(cfg.txtLocation, "OnValidated", EventArgs.Empty)
                 End Sub)
         Assert.Equal(made, Host.Ui(Function() cfg.txtLocation.Text))
         Close(cfg, "OK")
@@ -226,7 +226,7 @@ Public Class ConfigTests
         Dim cfg As frmConfig = Open("admin", True)
         Host.Ui(Sub()
                     cfg.txtLocation.Text = bad
-                    Raise(cfg.txtLocation, "OnValidated")
+                    Host.Raise(cfg.txtLocation, "OnValidated", EventArgs.Empty)
                 End Sub)
         Assert.Equal(g_ClsAppMessage.GetMessage("Message090"), Host.Messages.Single())
         Assert.Equal(g_Setting.DataLocation, Host.Ui(Function() cfg.txtLocation.Text))
@@ -343,10 +343,6 @@ Public Class ConfigTests
         Dim target As Button = If(button = "OK", cfg.btnOK, cfg.btnCancel)
         g_MainForm.BeginInvoke(New MethodInvoker(Sub() target.PerformClick()))
         Host.WaitUntil(Function() Host.Ui(Function() Not Application.OpenForms.OfType(Of frmConfig)().Any()), 30)
-    End Sub
-
-    Private Shared Sub Raise(ByVal control As Control, ByVal method As String)
-        GetType(Control).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
     End Sub
 
     ''' <summary>A single value of the system database, as text.</summary>

@@ -66,7 +66,7 @@ Public Class GasTests
                     form.dgdSolenoid.CurrentCell = New DataGridCell(1, 1)
                     Assert.True(form.cmbCylinder.Visible)
                     form.cmbCylinder.SelectedIndex = 1
-                    Raise(form.cmbCylinder, "OnSelectionChangeCommitted", EventArgs.Empty)
+                    Host.Raise(form.cmbCylinder, "OnSelectionChangeCommitted", EventArgs.Empty)
                     ' A click on Apply takes the focus, and the grid's edit with it.
                     form.btnApply.Focus()
                     form.btnApply.PerformClick()
@@ -80,7 +80,7 @@ Public Class GasTests
         Host.Ui(Sub()
                     Dim cell As Rectangle = form.dgdSolenoid.GetCellBounds(2, 1)
                     Dim p As Point = form.dgdSolenoid.PointToScreen(New Point(cell.X + 5, cell.Y + 5))
-                    Raise(form.dgdSolenoid, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, "0001"), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move))
+                    Host.Raise(form.dgdSolenoid, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, "0001"), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move))
                     form.btnOK.PerformClick()
                 End Sub)
         Assert.False(Host.Ui(Function() form.Visible))
@@ -102,11 +102,11 @@ Public Class GasTests
         Dim detail As frmCylinderDetail = Dialog(Of frmCylinderDetail)(Sub() list.btnNew.PerformClick())
         Host.Ui(Sub()
                     detail.cmbPreDefineCylinder.SelectedValue = "MIX-4"
-                    Raise(detail.cmbPreDefineCylinder, "OnSelectionChangeCommitted", EventArgs.Empty)
+                    Host.Raise(detail.cmbPreDefineCylinder, "OnSelectionChangeCommitted", EventArgs.Empty)
                     detail.dgdGas.CurrentCell = New DataGridCell(4, 0)
                     Assert.True(detail.cmbGas.Visible)
                     detail.cmbGas.SelectedValue = "SO2(ppm)"
-                    Raise(detail.cmbGas, "OnSelectionChangeCommitted", EventArgs.Empty)
+                    Host.Raise(detail.cmbGas, "OnSelectionChangeCommitted", EventArgs.Empty)
                     detail.dgdGas(4, 2) = 5.0F
                     detail.txtLotNo.Text = "L1"
                     detail.chkBump.Checked = True
@@ -238,7 +238,7 @@ Public Class GasTests
         ' A double-click on the row opens the log window on that test, shown in its detail.
         Host.Ui(Sub()
                     result.lvwBump.Items(0).Selected = True
-                    Raise(result.lvwBump, "OnItemActivate", EventArgs.Empty)
+                    Host.Raise(result.lvwBump, "OnItemActivate", EventArgs.Empty)
                 End Sub)
         Dim logs As frmLog = Owned(Of frmLog)()
         Assert.Equal("A0300001 " & tested.ToString("s"), _
@@ -377,10 +377,6 @@ Public Class GasTests
     Private Shared Sub Close(ByVal dialog As Form, ByVal click As Action)
         g_MainForm.BeginInvoke(click)
         Host.WaitUntil(Function() Host.Ui(Function() Not dialog.Visible), 60)
-    End Sub
-
-    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
-        Host.Ui(Sub() target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e}))
     End Sub
 
     ''' <summary>The statuses of the docked detectors (not of the one a poll is just reading, ID -1).</summary>

@@ -109,6 +109,12 @@ Public Module Host
         form.Invoke(Sub() onKeyDown.Invoke(form, New Object() {New KeyEventArgs(keys)}))
     End Sub
 
+    ''' <summary>Raises an event of a control as the mouse or keyboard does (a click, a drag, a column click).</summary>
+    Public Sub Raise(ByVal control As Control, ByVal method As String, ByVal args As EventArgs)
+        Dim info As MethodInfo = control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {args.GetType()}, Nothing)
+        Ui(Sub() info.Invoke(control, New Object() {args}))
+    End Sub
+
     Public Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
         Dim limit As DateTime = Now.AddSeconds(seconds)
         Do Until condition()

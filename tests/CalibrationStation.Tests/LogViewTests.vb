@@ -64,10 +64,10 @@ Public Class LogViewTests
         Assert.Equal({"HC(%LEL)", "100", "10", "20", "50"}, Host.Ui(Function() head.lvwSensor.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()))
         ' A click on the sensors turns %LEL into vol% (M_GAS: 20 %LEL per vol%, shown in steps of 1) and back.
         Host.Ui(Sub() head.lvwSensor.Items(0).Selected = True)
-        Raise(head.lvwSensor, "OnClick", EventArgs.Empty)
+        Host.Raise(head.lvwSensor, "OnClick", EventArgs.Empty)
         Assert.Equal({"HC(vol%)", "5", "1", "1", "3"}, Host.Ui(Function() head.lvwSensor.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()))
         Host.Ui(Sub() head.lvwSensor.Items(1).Selected = True)
-        Raise(head.lvwSensor, "OnClick", EventArgs.Empty)
+        Host.Raise(head.lvwSensor, "OnClick", EventArgs.Empty)
         Assert.Equal("HC(%LEL)", Column(head.lvwSensor, 0)(0))
 
         ' By station and user as well: serial > station > user > type.
@@ -88,9 +88,9 @@ Public Class LogViewTests
         Assert.Equal({"Alarm log", "Event", "Interval log", "Bump test"}, Texts(log.tvwHistory.Nodes))
         Node(log, "Interval log", "")
         Dim serials As String() = Column(log.lvwHistory, 1)
-        Raise(log.lvwHistory, "OnColumnClick", New ColumnClickEventArgs(1))
+        Host.Raise(log.lvwHistory, "OnColumnClick", New ColumnClickEventArgs(1))
         Assert.Equal(serials.OrderBy(Function(s) s).ToArray(), Column(log.lvwHistory, 1))
-        Raise(log.lvwHistory, "OnColumnClick", New ColumnClickEventArgs(1))
+        Host.Raise(log.lvwHistory, "OnColumnClick", New ColumnClickEventArgs(1))
         Assert.Equal(serials.OrderByDescending(Function(s) s).ToArray(), Column(log.lvwHistory, 1))
 
         ' F5 in the tree reads the database again.
@@ -126,20 +126,20 @@ Public Class LogViewTests
         Dim p1 As New Point(graph.MarginLeft + (w - graph.MarginLeft - graph.MarginRight) \ 4, graph.MarginTop + 5)
         Dim p2 As New Point(w - graph.MarginRight - 20, h - graph.MarginBottom - 5)
         Dim zoomed As Integer() = {graph.TranslatePoint(p1, 0).X, graph.TranslatePoint(p2, 0).X}
-        Raise(trend.picLogGraph, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p1.X, p1.Y, 0))
-        Raise(trend.picLogGraph, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, (p1.X + p2.X) \ 2, (p1.Y + p2.Y) \ 2, 0))
-        Raise(trend.picLogGraph, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, p2.X, p2.Y, 0))
-        Raise(trend.picLogGraph, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, p2.X, p2.Y, 0))
+        Host.Raise(trend.picLogGraph, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p1.X, p1.Y, 0))
+        Host.Raise(trend.picLogGraph, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, (p1.X + p2.X) \ 2, (p1.Y + p2.Y) \ 2, 0))
+        Host.Raise(trend.picLogGraph, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, p2.X, p2.Y, 0))
+        Host.Raise(trend.picLogGraph, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, p2.X, p2.Y, 0))
         Assert.DoesNotContain("A system error occurred.", Host.Messages)
         Assert.Equal(zoomed, {graph.MinX, graph.MaxX})
         Assert.True(Host.Ui(Function() trend.hsbLogGraph.Enabled AndAlso trend.vsbLogGraph.Enabled AndAlso trend.hsbLogGraph.Value = graph.MinX))
         ' The scroll bars move the view, keeping its size.
         Dim min As Integer = graph.MinX
-        Raise(trend.hsbLogGraph, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallDecrement, min, min - 1000))
+        Host.Raise(trend.hsbLogGraph, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallDecrement, min, min - 1000))
         Assert.Equal({min - 1000, zoomed(1) - 1000}, {graph.MinX, graph.MaxX})
         Dim minY As Integer = graph.PointDatas(0).MinY
         Dim value As Integer = Host.Ui(Function() trend.vsbLogGraph.Value)
-        Raise(trend.vsbLogGraph, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallIncrement, value, value + 100))
+        Host.Raise(trend.vsbLogGraph, "OnScroll", New ScrollEventArgs(ScrollEventType.SmallIncrement, value, value + 100))
         Assert.Equal(minY - 100, graph.PointDatas(0).MinY)
         Host.Ui(Sub() trend.btnPrevious.PerformClick())
         Assert.Equal({graph.DefMinX, graph.DefMaxX}, {graph.MinX, graph.MaxX})
@@ -291,7 +291,7 @@ Public Class LogViewTests
         log = OpenLog()
         Node(log, "B09000001", "Interval log", "")
         Host.Ui(Sub() log.lvwHistory.Items(0).Selected = True)
-        Raise(log.lvwHistory, "OnDoubleClick", EventArgs.Empty)
+        Host.Raise(log.lvwHistory, "OnDoubleClick", EventArgs.Empty)
         Host.WaitUntil(Function() Host.Messages.Contains("The trend data file was not found."), 30)
         Host.WaitUntil(Function() Not Host.Ui(Function() Application.OpenForms.OfType(Of frmTrend)().Any(Function(f) f.Visible)), 10)
     End Sub
@@ -353,7 +353,7 @@ Public Class LogViewTests
     Private Shared Function OpenTrend(ByVal log As frmLog, ByVal serial As String, ByVal type As String) As frmTrend
         Node(log, serial, type, "")
         Host.Ui(Sub() log.lvwHistory.Items(log.lvwHistory.Items.Count - 1).Selected = True)
-        Raise(log.lvwHistory, "OnDoubleClick", EventArgs.Empty)
+        Host.Raise(log.lvwHistory, "OnDoubleClick", EventArgs.Empty)
         Return Host.Ui(Function() Application.OpenForms.OfType(Of frmTrend)().Single())
     End Function
 
@@ -403,12 +403,6 @@ Public Class LogViewTests
     Private Shared Sub Key(ByVal control As Control, ByVal key As Keys)
         Dim args As Object() = {Message.Create(control.Handle, &H100, New IntPtr(key), IntPtr.Zero)}
         Host.Ui(Sub() GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, args))
-    End Sub
-
-    ''' <summary>Raises an event of a control as the mouse does.</summary>
-    Private Shared Sub Raise(ByVal control As Control, ByVal method As String, ByVal args As EventArgs)
-        Dim info As MethodInfo = control.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {args.GetType()}, Nothing)
-        Host.Ui(Sub() info.Invoke(control, New Object() {args}))
     End Sub
 
     ''' <summary>Clicks a save button and gives file to its file dialog.</summary>

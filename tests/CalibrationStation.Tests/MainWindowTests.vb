@@ -86,14 +86,14 @@ Public Class MainWindowTests
 
         ' A click on a column sorts by it; a second click turns the order round.
         Dim byModel As New ColumnClickEventArgs(g_MainForm.chdModel.Index)
-        Raise(g_MainForm.lvwDevice, "OnColumnClick", byModel)
+        Host.Raise(g_MainForm.lvwDevice, "OnColumnClick", byModel)
         Assert.Equal({"CRADLE", "GX-2001", "GX-2003"}, Column(g_MainForm.chdModel).Distinct().ToArray())
-        Raise(g_MainForm.lvwDevice, "OnColumnClick", byModel)
+        Host.Raise(g_MainForm.lvwDevice, "OnColumnClick", byModel)
         Assert.Equal({"GX-2003", "GX-2001", "CRADLE"}, Column(g_MainForm.chdModel).Distinct().ToArray())
 
-        Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
+        Host.Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
         Assert.Equal({"A03000001", "-"}, Column(g_MainForm.chdSerialNo).Distinct().ToArray())
-        Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
+        Host.Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
         Assert.Contains("A01000001", Column(g_MainForm.chdSerialNo))
 
         Host.Ui(Sub() g_MainForm.lvwDevice.Items.Clear())
@@ -130,7 +130,7 @@ Public Class MainWindowTests
         AddDevices(2)
         ' With "connected devices only" (none docked) the file still lists every device, and the
         ' box stays checked.
-        Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
+        Host.Raise(g_MainForm.chkConnectedDevice, "OnClick", EventArgs.Empty)
         Directory.CreateDirectory(Path.Combine(Application.StartupPath, "out"))
         Dim file As String = Path.Combine(Application.StartupPath, "out", "list.csv")
         Host.FileName = file
@@ -196,7 +196,7 @@ Public Class MainWindowTests
 
         ' A double click shows the line in a message box.
         Host.Ui(Sub() g_MainForm.lstLog.SelectedIndex = 1)
-        Raise(g_MainForm.lstLog, "OnDoubleClick", EventArgs.Empty)
+        Host.Raise(g_MainForm.lstLog, "OnDoubleClick", EventArgs.Empty)
         Assert.Equal(items()(1), Host.Messages.Last())
     End Sub
 
@@ -264,13 +264,6 @@ Public Class MainWindowTests
     Private Shared Function Column(ByVal header As ColumnHeader) As String()
         Return Host.Ui(Function() g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(header.Index).Text).ToArray())
     End Function
-
-    ''' <summary>Raises an event of a control as a mouse action does (a click, a double click, a click on a column header).</summary>
-    Private Shared Sub Raise(ByVal control As Control, ByVal method As String, ByVal args As EventArgs)
-        Dim info As Reflection.MethodInfo = control.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, _
-                                                                        Nothing, New Type() {args.GetType()}, Nothing)
-        Host.Ui(Sub() info.Invoke(control, New Object() {args}))
-    End Sub
 
     ''' <summary>Runs a bash command line and gives its output.</summary>
 End Class
