@@ -289,7 +289,7 @@ Public Class GasTests
                                If Not isReply AndAlso text.Substring(5, 7) = "BC,W,01" Then Host.Station(lines(0), lines(2), lines(3))
                                If Not isReply OrElse text.Substring(3, 7) <> "01HA,R," Then Return text
                                Dim body As String = text.Substring(0, text.LastIndexOf(","c) + 1) & "0010" & ChrW(3)
-                               Return body & Sum(body) & ChrW(4)
+                               Return body & g_Stations.ItemFromAddress(1).CalculateSum(body) & ChrW(4)
                            End Function
         Run(g_MainForm.btnBump, "A0300001", "A0300002", "A0300003")
         Dim result As frmStatus = Results()
@@ -388,10 +388,5 @@ Public Class GasTests
     ''' <summary>The rows of a list: its texts, space separated.</summary>
     Private Shared Function Listed(ByVal list As ListView, Optional ByVal columns As Integer = 4) As String()
         Return Host.Ui(Function() list.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join(" ", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Take(columns).Select(Function(s) s.Text))).ToArray())
-    End Function
-
-    ''' <summary>A frame's checksum: the low byte of minus the sum of its characters, in hex.</summary>
-    Private Shared Function Sum(ByVal text As String) As String
-        Return ((-text.Sum(Function(c) AscW(c))) And &HFF).ToString("X2")
     End Function
 End Class
