@@ -383,7 +383,7 @@ Continue_For:
                                     Dim SelfNo As String = Dev.SerialNo
                                     ErrNo = g_Stations.ItemFromAddress(1).DeviceConnectionConfirmRead(Ch)
                                     If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
-                                        buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
+                                        buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch - 1), "", "")
                                         ' The catch below takes only thread aborts, so this error
                                         ' leaves doDischarge and ends the whole discharge job
                                         ' through the general handler in ExecDischarge.
@@ -404,20 +404,20 @@ Continue_For:
                                         g_Stations.ItemFromAddress(1).CradleStatus(Dev.CradleChannel - 1) = BaseStation.EnumStatus.STS_NORMAL
                                         g_Stations.ItemFromAddress(1).CradleErrorCount(Dev.CradleChannel - 1) = 0
                                         RefreshDeviceList()
-                                        buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), SelfNo, CStr(Ch), "")
+                                        buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), SelfNo, CStr(Ch - 1), "")
                                         WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                         ' A failure switching off this channel's valve and pump
                                         ' ends the job the same way as a failed connection read.
                                         ErrNo = g_Stations.ItemFromAddress(1).BalvePompWrite(Ch, 0)
                                         If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
-                                            buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
+                                            buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch - 1), "", "")
                                             Err.Raise(-2147220991, , buf)
                                         End If
                                         Dev.Status = BaseDevice.EnumStatus.Standby
                                         Call RefreshDeviceListStatus()
                                         ErrNo = g_Stations.ItemFromAddress(1).CradleLEDWrite(Ch, BaseStation.EnumLED.ORANGE)
                                         If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
-                                            buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch), "", "")
+                                            buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch - 1), "", "")
                                             WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                         End If
                                         Dev.IsSelected = False

@@ -415,11 +415,11 @@ Public Module mdlCalibrationStation
                 Dim cline As String
                 cline = sr.ReadLine
                 If InStr(cline, "/*") > 0 Then
+                    commentFg = InStr(InStr(cline, "/*") + 2, cline, "*/") = 0
                     cline = cline.Substring(0, InStr(cline, "/*") - 1)
-                    commentFg = True
                 End If
                 If commentFg AndAlso InStr(cline, "*/") > 0 Then
-                    cline = cline.Substring(0, InStr(cline, "*/") - 1)
+                    cline = cline.Substring(InStr(cline, "*/") + 1)
                     commentFg = False
                 End If
                 ' Anything after "--" on a line is dropped.

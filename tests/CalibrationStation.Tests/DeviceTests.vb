@@ -302,7 +302,8 @@ Public Class DeviceTests
         Menu("B09000001", Function() g_MainForm.mniDischarge)
         ' The detector switches itself off when discharged; the job ends when the cradle is empty.
         Done()
-        Assert.True(Listed(Text("Message069", "B09000001", 10)))
+        ' The message numbers the cradle from 0, as the main list does.
+        Assert.True(Listed(Text("Message069", "B09000001", 9)))
         Assert.Null(Docked("B09000001"))
         Assert.Equal(BaseStation.EnumLED.ORANGE, Led(10))
         Assert.DoesNotContain(g_ClsAppMessage.GetMessage("Message000"), Host.Messages)

@@ -9,8 +9,9 @@ Public Class StartTests
 
     Public Shared Sub FirstStart()
         File.WriteAllLines(Path.Combine(Application.StartupPath, "CStation.upd"), New String() { _
+            "/* a one-line comment */", _
             "[SYS_0001] -- a patch of the system database", _
-            "UPDATE M_GAS SET LEL = LEL + 1;", _
+            "UPDATE M_GAS SET LEL = LEL + 1;", "/* a comment", "DELETE FROM M_GAS;", "that ends here */", _
             "[LOG_0001]", "INSERT INTO M_EVENT (ID, EVENT)", "VALUES (900, 'patched');"})
         Host.Start()
         ' No ini and no log database: both are made, and the user is told of the new database.
