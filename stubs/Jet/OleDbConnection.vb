@@ -211,6 +211,21 @@ Namespace Global.System.Data.OleDb
         End Property
     End Class
 
+    ''' <summary>
+    ''' Jet compares text (=, IN, joins, GROUP BY) without regard to case or trailing spaces. The
+    ''' text columns are declared COLLATE NOCASE, so this takes SQLite's NOCASE over on every
+    ''' connection (Mono.Data.Sqlite binds the loaded assemblies' SqliteFunction classes). LIKE
+    ''' does not use it and, as in Jet, sees the trailing spaces.
+    ''' </summary>
+    <SqliteFunction(Name:="NOCASE", FuncType:=FunctionType.Collation)>
+    Friend Class JetTextCollation
+        Inherits SqliteFunction
+
+        Public Overrides Function Compare(ByVal param1 As String, ByVal param2 As String) As Integer
+            Return String.CompareOrdinal(param1.TrimEnd(" "c).ToLowerInvariant(), param2.TrimEnd(" "c).ToLowerInvariant())
+        End Function
+    End Class
+
     Public NotInheritable Class OleDbSchemaGuid
         Public Shared ReadOnly Columns As Guid = Guid.NewGuid()
     End Class

@@ -383,14 +383,14 @@ Friend Class DetectorSim
     End Function
 
     ''' <summary>
-    ''' The last bump (B) record per slot, or the last passed calibration (C): a failed span leaves
-    ''' the detector's calibration (and its date) as it was.
+    ''' The last passed bump (B) or calibration (C) record per slot: a failed test leaves the
+    ''' detector's record (and its date) as it was.
     ''' </summary>
     Private Function Last(ByVal kind As Char) As String
         Dim s As New List(Of String)
         For i As Integer = 0 To N - 1
             Dim k As Integer = i
-            Dim r As Rec = m_Log.FindLast(Function(x) x.Kind = kind AndAlso x.Slot = k AndAlso (kind = "B"c OrElse x.Id = 1))
+            Dim r As Rec = m_Log.FindLast(Function(x) x.Kind = kind AndAlso x.Slot = k AndAlso x.Id = 1)
             If r Is Nothing Then
                 s.Add(New String("*"c, 22))
             Else

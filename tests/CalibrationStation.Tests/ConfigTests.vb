@@ -248,7 +248,7 @@ Public Class ConfigTests
         Host.WaitUntil(Function() Host.Messages.Contains(g_ClsAppMessage.GetMessage("Message046")), 30)
         ' Renumbered from 1 in the order of the old IDs, with every table and the trend files.
         For Each table As String In {"T_DEVICE", "T_SENSOR", "T_CALLOG", "T_TESTLOG", "T_LOG_HEAD", "T_LOG", "T_EVENTLOG"}
-            Assert.Equal({"1|IMP00003", "2|IMP00007"}, Host.Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table & " ORDER BY ID"))
+            Assert.Equal({"1|IMP00003", "2|IMP00007"}, Host.Rows(Live, "SELECT ID || '|' || RTRIM(SERIAL_NO) FROM " & table & " ORDER BY ID"))
         Next
         Assert.Equal("IMP00007", File.ReadAllText(Path.Combine(Application.StartupPath, "CStationLog_Trend", "IMP00007", "IV1.Dat")))
         Assert.Equal(2, Host.Ui(Function() cfg.lvwDevice.Items.Count))
@@ -275,9 +275,9 @@ Public Class ConfigTests
         For Each table As String In {"DEVICE", "SENSOR", "CALLOG", "TESTLOG", "LOG_HEAD", "LOG", "EVENTLOG"}
             Dim lines As String() = File.ReadAllLines(Path.Combine(Out, "exp_" & table & ".csv"))
             Assert.Equal(3, lines.Length)
-            Assert.Contains("""EXP00002""", lines(2))
+            Assert.Contains("""EXP00002", lines(2))
         Next
-        Assert.Equal("2,""EXP00002"",1,1,2024-03-02 10:00:00,""Calibration"",1,""IV1""", File.ReadAllLines(Path.Combine(Out, "exp_EVENTLOG.csv"))(2))
+        Assert.Equal("2,""EXP00002    "",1,1,2024-03-02 10:00:00,""Calibration"",1,""IV1""", File.ReadAllLines(Path.Combine(Out, "exp_EVENTLOG.csv"))(2))
         ' Database: a new file from the template; removed from this one, which is compacted.
         Dim exported As String = Path.Combine(Out, "exp.mdb")
         Host.Messages.Clear()
@@ -290,8 +290,8 @@ Public Class ConfigTests
                 End Sub)
         Host.WaitUntil(Function() Host.Messages.Contains(g_ClsAppMessage.GetMessage("Message047")), 30)
         For Each table As String In {"T_DEVICE", "T_SENSOR", "T_CALLOG", "T_TESTLOG", "T_LOG_HEAD", "T_LOG", "T_EVENTLOG"}
-            Assert.Equal({"1|EXP00001"}, Host.Rows(exported, "SELECT ID || '|' || SERIAL_NO FROM " & table))
-            Assert.Equal({"2|EXP00002"}, Host.Rows(Live, "SELECT ID || '|' || SERIAL_NO FROM " & table))
+            Assert.Equal({"1|EXP00001"}, Host.Rows(exported, "SELECT ID || '|' || RTRIM(SERIAL_NO) FROM " & table))
+            Assert.Equal({"2|EXP00002"}, Host.Rows(Live, "SELECT ID || '|' || RTRIM(SERIAL_NO) FROM " & table))
         Next
         Assert.Equal("10", Host.Rows(exported, "SELECT COUNT(*) FROM M_SENSOR").Single())
         Assert.True(File.Exists(Path.Combine(Out, "exp_Trend", "EXP00001", "IV1.Dat")))
@@ -352,20 +352,22 @@ Public Class ConfigTests
 
     ''' <summary>
     ''' Records a detector in a log database as a download does: a row in each of the seven tables
-    ''' and a trend file beside the database.
+    ''' (the log tables with the serial padded to the protocol's 12 characters) and a trend file
+    ''' beside the database.
     ''' </summary>
     Private Shared Sub AddDevice(ByVal dbFile As String, ByVal id As Integer, ByVal serial As String)
         Dim db As New General.OleDbCon(dbFile, "", 1000, 10)
         Dim s As String = db.Val2SqlStr(serial)
+        Dim padded As String = db.Val2SqlStr(serial.PadRight(12))
         Dim day As String = db.Val2SqlStr(New DateTime(2024, 3, id, 10, 0, 0))
         For Each sql As String In {"T_DEVICE (ID, SEND_NO, MODEL, SERIAL_NO, STATION, [USER], DATE_TIME, CAL_INTERVAL, SAM_INTERVAL, LOAD_DATE) VALUES (" & _
                                        id & ", 0, 'GX-2009', " & s & ", 'ST', 'US', " & day & ", 90, 300, " & day & ")", _
                                    "T_SENSOR (ID, SEND_NO, SERIAL_NO, SENSOR_NO, SENSOR_ID) VALUES (" & id & ", 0, " & s & ", 1, 3)", _
                                    "T_CALLOG (ID, SEND_NO, SERIAL_NO, SENSOR_NO, CAL_NO, CAL_DATE, JUDGE) VALUES (" & id & ", 0, " & s & ", 1, 1, " & day & ", True)", _
                                    "T_TESTLOG (ID, SEND_NO, SERIAL_NO, SENSOR_NO, TEST_NO, TEST_DATE, JUDGE) VALUES (" & id & ", 0, " & s & ", 1, 1, " & day & ", True)", _
-                                   "T_LOG_HEAD (ID, SERIAL_NO, SENSOR_NO, SAM_ID, SAM_DATE, FOLDER) VALUES (" & id & ", " & s & ", 1, 'IV1', " & day & ", " & s & ")", _
-                                   "T_LOG (ID, SERIAL_NO, SENSOR_NO, SAM_ID, SAMPLE_NO, SAM_DATE, VAL) VALUES (" & id & ", " & s & ", 1, 'IV1', 1, " & day & ", 2.5)", _
-                                   "T_EVENTLOG (ID, SERIAL_NO, SENSOR_NO, EVENT_NO, EVENT_DATE, EVENT_ID, TYPE, SAM_ID) VALUES (" & id & ", " & s & ", 1, 1, " & day & ", 6, 1, 'IV1')"}
+                                   "T_LOG_HEAD (ID, SERIAL_NO, SENSOR_NO, SAM_ID, SAM_DATE, FOLDER) VALUES (" & id & ", " & padded & ", 1, 'IV1', " & day & ", " & s & ")", _
+                                   "T_LOG (ID, SERIAL_NO, SENSOR_NO, SAM_ID, SAMPLE_NO, SAM_DATE, VAL) VALUES (" & id & ", " & padded & ", 1, 'IV1', 1, " & day & ", 2.5)", _
+                                   "T_EVENTLOG (ID, SERIAL_NO, SENSOR_NO, EVENT_NO, EVENT_DATE, EVENT_ID, TYPE, SAM_ID) VALUES (" & id & ", " & padded & ", 1, 1, " & day & ", 6, 1, 'IV1')"}
             db.ExecuteSql("INSERT INTO " & sql)
         Next
         db.Disconnect()

@@ -175,19 +175,29 @@ Public Class GasTests
     End Sub
 
     Public Shared Sub Bump()
-        ' 30 % threshold: H2S 15 for 25 fails, CO 36 for 50 passes (the GX-2009 judges itself);
-        ' with "auto" the failed detector is calibrated at once.
-        Start("C1 " & GX2003, "C2 " & GX2009, "S2 HC=50 OXY=12.0 H2S=15 CO=36")
+        ' 30 % threshold: H2S 15 for 25 fails, CO 36 for 50 passes (a GX-2009 judges itself);
+        ' with "auto" the failed detectors are calibrated at once.
+        Start("C1 " & GX2003, "C2 " & GX2009, "C3 GX-2009 B0900002 HC/%LEL/100/1 OXY/vol%/25.0/0.1 H2S/ppm/30.0/0.1", "S2 HC=50 OXY=12.0 H2S=15 CO=36")
+        ' B0900002's H2S sensor passed its last bump test 10 days ago, as the detector had told.
+        Dim earlier As Date = Date.Parse(Now.AddDays(-10).ToString("s"))
+        Dim log As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+        log.ExecuteSql("INSERT INTO T_TESTLOG (ID, SEND_NO, SERIAL_NO, SENSOR_NO, TEST_NO, TEST_DATE, JUDGE) VALUES (99, 0, 'B0900002', 3, 0, " & log.Val2SqlStr(earlier) & ", True)")
+        log.Disconnect()
         Host.Ui(Sub() g_MainForm.chkAuto.Checked = True)
-        Run(g_MainForm.btnBump, "A0300001", "B0900001")
+        Run(g_MainForm.btnBump, "A0300001", "B0900001", "B0900002")
         Dim result As frmStatus = Results()
         Assert.Equal({"A0300001 1 50 50 True 30", "A0300001 2 12 12 True 30", "A0300001 3 15 25 False 30", _
-                      "B0900001 1 50 50 True 30", "B0900001 2 12 12 True 30", "B0900001 3 36 50 True 30"}, _
+                      "B0900001 1 50 50 True 30", "B0900001 2 12 12 True 30", "B0900001 3 36 50 True 30", _
+                      "B0900002 1 50 50 True 30", "B0900002 2 12 12 True 30", "B0900002 3 15 25 False 30"}, _
                      Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, TEST_RESULT, CONCENTRATION, JUDGE, THRESHOLD FROM T_TESTLOG WHERE TEST_NO <> 0 ORDER BY SERIAL_NO, SENSOR_NO"))
-        Assert.Equal({"0 A0300001 USER H2S(ppm)"}, Listed(result.lvwBump))
-        Assert.Equal({"A0300001 3 15 25 True"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 AND SENSOR_NO = 3"))
+        Assert.Equal({"0 A0300001 USER H2S(ppm)", "2 B0900002 USER H2S(ppm)"}, Listed(result.lvwBump))
+        Assert.Equal({"A0300001 3 15 25 True", "B0900002 3 15 25 True"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, SENSOR_NO, BEFORE_CAL, AFTER_CAL, JUDGE FROM T_CALLOG WHERE CAL_NO <> 0 AND SENSOR_NO = 3 ORDER BY SERIAL_NO"))
         Assert.Equal(0, Host.Ui(Function() result.lvwCal.Items.Count))
-        Assert.Equal({BaseDevice.EnumStatus.CalibrationSuccess, BaseDevice.EnumStatus.BumpSuccess}, Statuses())
+        Assert.Equal({BaseDevice.EnumStatus.CalibrationSuccess, BaseDevice.EnumStatus.BumpSuccess, BaseDevice.EnumStatus.CalibrationSuccess}, Statuses())
+        ' Its failed bump test leaves its next bump test due from the earlier one.
+        Host.Ui(Sub() g_MainForm.RefreshDeviceList())
+        Assert.Equal(Format(earlier.AddDays(g_Setting.BumpTestInterval), "G"), Host.Ui(Function() g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)() _
+                         .First(Function(i) i.SubItems(1).Text = "B0900002").SubItems(g_MainForm.chdNextTestDate.Index).Text))
     End Sub
 
     Public Shared Sub AutoBump()

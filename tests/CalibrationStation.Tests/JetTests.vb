@@ -100,6 +100,17 @@ Public Class JetTests
     End Sub
 
     <Fact>
+    Public Sub EqualsAndInIgnoreTrailingSpacesAndLikeDoesNot()
+        ' A download stores the serial padded to the protocol's field width.
+        Dim log As New General.OleDbCon(NewLogDb(), "", 1000, 10)
+        log.ExecuteSql("INSERT INTO T_LOG_HEAD (ID, SERIAL_NO, SENSOR_NO, SAM_ID) VALUES (1, 'A03000001   ', 1, 'IV1')")
+        Assert.Equal({"A03000001   "}, Rows(log, "SELECT SERIAL_NO FROM T_LOG_HEAD WHERE SERIAL_NO = 'a03000001'"))
+        Assert.Equal(1, CInt(log.SelectSqlScalar("SELECT COUNT(*) FROM T_LOG_HEAD WHERE SERIAL_NO IN ('X', 'A03000001')")))
+        Assert.Equal(0, CInt(log.SelectSqlScalar("SELECT COUNT(*) FROM T_LOG_HEAD WHERE SERIAL_NO LIKE 'A03000001'")))
+        log.Disconnect()
+    End Sub
+
+    <Fact>
     Public Sub JetSqlConstructsAreTranslated()
         Dim sysPath As String = SysCopy()
         Dim log As New General.OleDbCon(NewLogDb(), "", 1000, 10)
