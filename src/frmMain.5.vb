@@ -239,6 +239,18 @@ Partial Public Class frmMain
             RefreshDeviceList_()
         End If
     End Sub
+
+#If STUBS Then
+    ''' <summary>
+    ''' Mono adds a message box to the owned forms of the window it is shown over and leaves it
+    ''' there once closed; on Windows a message box is never an owned form.
+    ''' </summary>
+    Public Shadows ReadOnly Property OwnedForms() As Form()
+        Get
+            Return Array.FindAll(MyBase.OwnedForms, Function(f) f.Visible OrElse f.GetType().Assembly Is GetType(frmMain).Assembly)
+        End Get
+    End Property
+#End If
 #End Region
 
 End Class

@@ -50,6 +50,11 @@ Public Class ConfigTests
         Host.Run("ConfigTests.Export")
     End Sub
 
+    <Fact>
+    Public Sub SettingsOpenAfterAMessageBoxButNotBesideADetectorWindow()
+        Host.Run("ConfigTests.AfterMessageBox")
+    End Sub
+
     Private Shared ReadOnly Live As String = Path.Combine(Application.StartupPath, "CStationLog.mdb")
     Private Shared ReadOnly Out As String = Path.Combine(Application.StartupPath, "out")
 
@@ -299,6 +304,30 @@ Public Class ConfigTests
         Assert.True(File.Exists(Live & ".old"))
         Assert.Equal(1, Host.Ui(Function() cfg.lvwDevice.Items.Count))
         Close(cfg, "Cancel")
+    End Sub
+
+    Public Shared Sub AfterMessageBox()
+        Host.Station("C1 GX-2003 A03000001")
+        Host.Start()
+        Host.WaitUntil(Function() Host.Ui(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY AndAlso g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)() _
+            .Any(Function(r) r.SubItems(g_MainForm.chdSerialNo.Index).Text = "A03000001" AndAlso r.SubItems(g_MainForm.lvwDevice.Columns.Count + 1).Text <> "-1")), 90)
+        ' A message box of the main window, answered: a bump test with no detector selected.
+        Host.Messages.Clear()
+        Host.Ui(Sub() g_MainForm.btnBump.PerformClick())
+        Assert.Equal(1, Host.Messages.Count)
+        Close(Open("admin"), "Cancel")
+        ' A detector window is open: the settings are refused until it is closed.
+        Host.Ui(Sub()
+                    For Each row As ListViewItem In g_MainForm.lvwDevice.Items
+                        row.Selected = row.SubItems(g_MainForm.chdSerialNo.Index).Text = "A03000001"
+                    Next
+                    g_MainForm.mniOpen.PerformClick()
+                End Sub)
+        Host.Messages.Clear()
+        Host.Ui(Sub() g_MainForm.btnConfig.PerformClick())
+        Assert.Equal(g_ClsAppMessage.GetMessage("Message040"), Host.Messages.Single())
+        Host.Ui(Sub() g_MainForm.GetDeviceFormBySerialNo("A03000001").btnCancel.PerformClick())
+        Close(Open("admin"), "Cancel")
     End Sub
 
     ''' <summary>
