@@ -309,8 +309,7 @@ Public Class ConfigTests
     Public Shared Sub AfterMessageBox()
         Host.Station("C1 GX-2003 A03000001")
         Host.Start()
-        Host.WaitUntil(Function() Host.Ui(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY AndAlso g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)() _
-            .Any(Function(r) r.SubItems(g_MainForm.chdSerialNo.Index).Text = "A03000001" AndAlso r.SubItems(g_MainForm.lvwDevice.Columns.Count + 1).Text <> "-1")), 90)
+        DeviceTests.Ready("A03000001")
         ' A message box of the main window, answered: a bump test with no detector selected.
         Host.Messages.Clear()
         Host.Ui(Sub() g_MainForm.btnBump.PerformClick())

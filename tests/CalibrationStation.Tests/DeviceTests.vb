@@ -89,7 +89,7 @@ Public Class DeviceTests
     ''' Waits until the detector is docked, its settings (and logs if asked) stored, its row in the
     ''' list no longer the provisional one (SEND_NO -1) and the station in Standby.
     ''' </summary>
-    Private Shared Function Ready(ByVal serial As String) As BaseDevice
+    Friend Shared Function Ready(ByVal serial As String) As BaseDevice
         Host.WaitUntil(Function() Docked(serial) IsNot Nothing AndAlso Docked(serial).Status = BaseDevice.EnumStatus.Standby AndAlso _
             Host.Ui(Function() g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)().Any(Function(r) r.SubItems(g_MainForm.chdSerialNo.Index).Text = serial _
                 AndAlso r.SubItems(g_MainForm.lvwDevice.Columns.Count + 1).Text <> "-1")) AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 90)
