@@ -130,8 +130,8 @@ Public Module Host
 
     ''' <summary>The printer is CUPS's PDF queue: .ci/run sets it up, else it is set up here (as root).</summary>
     Public Sub Printer()
-        Assert.Equal("", Shell("lpstat -p PDF >/dev/null 2>&1 || { pgrep -x cupsd >/dev/null || /usr/sbin/cupsd; " & _
-            "for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done; " & _
+        Assert.Equal("", Shell("lpstat -p PDF >/dev/null 2>&1 || { " & _
+            "for i in $(seq 40); do lpstat -r 2>/dev/null | grep -q ""scheduler is running"" && break; pgrep -x cupsd >/dev/null || /usr/sbin/cupsd; sleep 0.5; done; " & _
             "lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd; } >/dev/null 2>&1; lpstat -p PDF >/dev/null 2>&1 || echo no PDF queue"))
     End Sub
 
