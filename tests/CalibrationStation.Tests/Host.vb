@@ -155,6 +155,7 @@ Public Module Host
         Return text
     End Function
 
+    ''' <summary>Runs a bash command line and gives its output.</summary>
     Public Function Shell(ByVal command As String) As String
         Dim info As New ProcessStartInfo("bash", "-c """ & command.Replace("""", "\""") & """")
         info.UseShellExecute = False
@@ -182,7 +183,6 @@ Public Module Host
         con.Disconnect()
         Return result.ToArray()
     End Function
-
 
     Private Sub AnswerDialogs()
         Do Until m_Stop

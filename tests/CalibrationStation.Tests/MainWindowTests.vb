@@ -264,6 +264,4 @@ Public Class MainWindowTests
     Private Shared Function Column(ByVal header As ColumnHeader) As String()
         Return Host.Ui(Function() g_MainForm.lvwDevice.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(header.Index).Text).ToArray())
     End Function
-
-    ''' <summary>Runs a bash command line and gives its output.</summary>
 End Class
