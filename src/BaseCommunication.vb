@@ -373,6 +373,7 @@ Public MustInherit Class BaseCommunication
                                          Format(Now, "s").Substring(0, 10).Replace("-", "") & ".log"
                 Dim fs3 As New FileStream(writepath2, FileMode.Append)
                 Dim sw3 As New StreamWriter(fs3, System.Text.Encoding.Default)
+                Try
 
 
                 sTimeout = Now.AddSeconds(m_CommTimeOut)
@@ -405,7 +406,9 @@ Public MustInherit Class BaseCommunication
 
                     End If
                 Loop
-                sw3.Close()
+                Finally
+                    sw3.Close()
+                End Try
                 sw3 = Nothing
                 fs3 = Nothing
 
