@@ -551,6 +551,11 @@ Partial Public Class DeviceGX2003
             FlashMemoryDumpRead = 0
 
         Catch ex As Exception
+            If (tsW IsNot Nothing) Then
+                tsW.Close()
+            ElseIf (fsW IsNot Nothing) Then
+                fsW.Close()
+            End If
             FlashMemoryDumpRead = -9
 
         End Try
