@@ -98,7 +98,7 @@ Partial Public Class DeviceGX2003
             End If
             Return m_Complete.Complete
         Catch ex As Exception
-            Return True
+            Return False
         End Try
 
     End Function
