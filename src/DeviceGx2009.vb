@@ -163,15 +163,15 @@ Public Class DeviceGX2009
                 i += 1
             Loop Until i = 24
             If ret = 0 Then
-                If Rstr.Length < 10 Then ret = -4
-                If Rstr.Substring(0, 1) <> Chr(2) Then ret = -4
+                If Rstr.Length < 16 Then ret = -4
+                If ret = 0 AndAlso Rstr.Substring(0, 1) <> Chr(2) Then ret = -4
                 ' The first 10 characters are STX, address, channel, cmd, comma, subcmd and comma.
                 ' The reply must echo them. Characters 10 to 15 must then echo data, so callers
                 ' send data of exactly 6 characters.
-                If Rstr.Substring(0, 10) <> [Cstr].Substring(0, 10) Then
+                If ret = 0 AndAlso Rstr.Substring(0, 10) <> [Cstr].Substring(0, 10) Then
                     ret = -4
                 End If
-                If Rstr.Substring(10, 6) <> data Then ret = -4
+                If ret = 0 AndAlso Rstr.Substring(10, 6) <> data Then ret = -4
             End If
             If ret = 0 Then
                 ' Characters 20 to 22 give the payload length in decimal, and characters 17 and 18
@@ -896,7 +896,7 @@ Public Class DeviceGX2009
             cntTry += 1
         Loop
         Me.m_UserPassword.Write.Used = CInt(RetBin.Substring(10, 1).Trim)
-        Me.m_UserPassword.Write.Passwd = Me.m_UserPassword.Read.Passwd
+        Me.m_UserPassword.Write.Passwd = CStr(RetBin.Substring(12, 4).Trim)
         Me.m_UserPassword.Read.Used = Me.m_UserPassword.Write.Used
         Me.m_UserPassword.Read.Passwd = Me.m_UserPassword.Write.Passwd
 
@@ -1515,6 +1515,7 @@ Public Class DeviceGX2009
                                 Dim LogLocal As String = g_ClsStringHandler.GetMainFileName(g_Setting.DataLocation) & "_Trend\" & GasBase.FolderID & "\" & GasBase.Names & ".Dat"
                                 Dim Tfno2 As Integer = FreeFile()
                                 FileOpen(Tfno2, LogLocal, OpenMode.Binary, OpenAccess.Write)
+                                Try
                                 ' Skips the EE EE tag. Data entries then follow until the next EE
                                 ' EE tag.
                                 LoopCount = LoopCount + 2
@@ -1531,7 +1532,9 @@ Public Class DeviceGX2009
                                         If Not NextOne(adrC, Tfno, adrCl, sAdrs, LoopCount, iSize, LogData) Then Exit Do
                                     End If
                                 Loop
-                                FileClose(Tfno2)
+                                Finally
+                                    FileClose(Tfno2)
+                                End Try
                             Else
                                 If Not NextOne(adrC, Tfno, adrCl, sAdrs, LoopCount, iSize, LogData) Then Exit Do
                             End If
@@ -1642,9 +1645,9 @@ Public Class DeviceGX2009
                 GasLists(cntr).Twa = (CInt(vData(st + 22)) * &H100 + CInt(vData(st + 23))) / (10 ^ GasLists(cntr).Points)
             End If
             If Not (vData(st + 24) = &HDD And vData(st + 25) = &HDD) Then
-                GasLists(cntr).Twa = (CInt(vData(st + 24)) * &H100 + CInt(vData(st + 25))) / (10 ^ GasLists(cntr).Points)
+                GasLists(cntr).Ratio = (CInt(vData(st + 24)) * &H100 + CInt(vData(st + 25))) / (10 ^ GasLists(cntr).Points)
             Else
-                GasLists(cntr).Twa = -121
+                GasLists(cntr).Ratio = -121
             End If
 
             GasLists(cntr).Enabled = True
@@ -1962,7 +1965,7 @@ Trailer2:
             Else
                 GasLists(cntr).Min = (CInt(vData(st + 11)) * &H100 + CInt(vData(st + 12))) / (10 ^ GasLists(cntr).Points)
             End If
-            If Not (vData(st + 13) = &HDD And vData(st + 13) = &HDD) Then
+            If Not (vData(st + 13) = &HDD And vData(st + 14) = &HDD) Then
                 GasLists(cntr).MinDate = logDate(vData, st + 13)
             Else
                 GasLists(cntr).MinDate = New Date(1900, 1, 1)
@@ -2144,6 +2147,7 @@ Rloop:
             g_AppLog.WriteLine( _
                 AppLog.EnumLogMode.RELEASE, _
                 ex.Message & vbNewLine & ex.StackTrace)
+            logOleDB.RollbackSubTrans()
             Return -9
         Finally
             FileClose(Tfno)
