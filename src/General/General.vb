@@ -661,6 +661,7 @@ Public Class Graph
 
         ' - 畫 graph 外框
         m_Graphics.DrawRectangle(pen, m_MarginLeft, m_MarginTop, m_Width - (m_MarginLeft + m_MarginRight), m_Height - (m_MarginTop + m_MarginBottom))
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -785,6 +786,7 @@ Public Class Graph
                 m_Graphics.DrawString("(V)", m_Font, m_Brush, labelX, valueY - (labelHeight * 2), m_StrFormatYLabel)
             End If
         End If
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -862,6 +864,7 @@ Public Class Graph
                 m_Graphics.DrawLine(m_Pen, CInt(minX * dataY), gradYPrev, CInt(maxX * dataY), gradYPrev)
             End If
         Next valueY
+        pen.Dispose()
     End Sub
 
     Public Sub DrawGraphXLabel()
@@ -962,6 +965,8 @@ Public Class Graph
             ' scrolls.
             dcounter += 1
         Next lidx
+        pen.Dispose()
+        lbl.Dispose()
     End Sub
 
     Public Sub DrawGraphHeader(ByVal headerStr As String)
