@@ -199,11 +199,13 @@ Public Class OleDbCon
     Public Sub CommitTrans()
         g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Commit Transaction")
         m_Transaction.Commit()
+        m_Transaction = Nothing
     End Sub
 
     Public Sub RollbackTrans()
         g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Rollback Transaction")
         m_Transaction.Rollback()
+        m_Transaction = Nothing
     End Sub
 
     ''' <summary>
