@@ -23,7 +23,7 @@ Public Class Other
                             Os = "Win95"
                         Case 10
                             Revision = .Version.Revision
-                            If Revision.ToString = "2222A" Then
+                            If Revision.ToString = "2222" Then
                                 Os = "Win98SE"
                             Else
                                 Os = "Win98"
