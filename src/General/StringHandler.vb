@@ -112,7 +112,7 @@ Public Class StringHandler
                     ' instead of being replaced.
                     ReturnStr = Left$(ReturnStr, CodePos - 1) & _
                             Mid$(ReturnStr, CodePos + 1)
-                    CodePos += Len(FmtStr(StartPos, 1)) - 1
+                    CodePos += 1
                 Else
                     ReturnStr = Left$(ReturnStr, CodePos - 1) & _
                             FmtStr(StartPos, 1) & Mid$(ReturnStr, CodePos + 2)
