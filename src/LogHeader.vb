@@ -74,6 +74,7 @@ Public Class LogHeader
                 ' call throws.
                 gas_Symbol = Mid(rangeNow, 1, InStr(rangeNow, "(") - 1)
                 unit = Mid(rangeNow, InStr(rangeNow, "("))
+                If (Not dbCon Is Nothing) Then dbCon.Disconnect()
                 dbCon = New OleDbCon(g_SysDataLocation, "<db-password>", 1000, 10)
                 ' Single quotes are doubled so a symbol that contains one stays inside the SQL
                 ' literal.
@@ -328,6 +329,12 @@ Public Class LogHeader
         cnt_r += 4                                     '行カウント
         ' ヘッダ部　印刷
         DrawReportHeader(cnt_r, e)
+        fntTitle.Dispose()
+        fntHead1.Dispose()
+        fntHead.Dispose()
+        brush.Dispose()
+        format.Dispose()
+        formatFar.Dispose()
 
     End Sub
 
@@ -416,6 +423,11 @@ Public Class LogHeader
         y = CType(y + font.GetHeight(e.Graphics) * 2, Integer)
         e.Graphics.DrawLine(penTB2, e.MarginBounds.Left, y, e.MarginBounds.Right, y)
         cnt_r = cnt_r + 2
+        brush.Dispose()
+        penTB.Dispose()
+        penTB2.Dispose()
+        format.Dispose()
+        formatFar.Dispose()
 
     End Sub
 #End Region
