@@ -75,7 +75,7 @@ Partial Public Class Signal
             End If
 
             Dim PaintArea As Graphics = e.Graphics
-            Dim ColorBrush As New SolidBrush(SystemColors.ControlDark)
+            Using ColorBrush As New SolidBrush(SystemColors.ControlDark)
 
             'First paint dark circle for rough edge
             PaintArea.FillPie(ColorBrush, 0, 0, Me.Width, Me.Height, 135, 180)
@@ -114,9 +114,11 @@ Partial Public Class Signal
             If m_Signal <> EnumSignal.OFF Then
                 'light effect
                 ColorBrush.Color = Color.White
-                Dim WhitePen As New Pen(Color.White, m_FrameWidth)
+                Using WhitePen As New Pen(Color.White, m_FrameWidth)
                 PaintArea.DrawArc(WhitePen, m_FrameWidth * 4, m_FrameWidth * 4, Me.Width - (m_FrameWidth * 4 * 2), Me.Height - (m_FrameWidth * 4 * 2), 165, 105)
+                End Using
             End If
+            End Using
 
         Catch err As Exception
 
