@@ -349,9 +349,10 @@ Partial Public Class frmConfig
         ' Tabs are matched by control name, so renaming tpgSensor or tpgParameter silently
         ' disables this handler.
         If tabOption.SelectedTab.Name = "tpgSensor" Then
-            Dim g As Graphics = Me.CreateGraphics()
-            g_ClsOther.FitWidth(g, dgdDefaultAlarmSetting, m_DvwDefaultAlarmSetting)
-            g_ClsOther.FitWidth(g, dgdAlarmRefference, m_DvwAlarmRefference)
+            Using g As Graphics = Me.CreateGraphics()
+                g_ClsOther.FitWidth(g, dgdDefaultAlarmSetting, m_DvwDefaultAlarmSetting)
+                g_ClsOther.FitWidth(g, dgdAlarmRefference, m_DvwAlarmRefference)
+            End Using
         ElseIf tabOption.SelectedTab.Name = "tpgParameter" Then
             Dim point As New System.Drawing.Point
             point.X = 0
