@@ -337,7 +337,7 @@ Partial Public Class frmConfig
 					sw.Write("""""")
 				Else
 					If(datReader.GetFieldType(i).FullName="System.String") Then
-						sw.Write("""" & datReader.GetValue(i) & """")
+						sw.Write("""" & CStr(datReader.GetValue(i)).Replace("""", """""") & """")
 					Else
 						If(datReader.GetFieldType(i).FullName="System.DateTime") Then
 							' The "s" pattern gives yyyy-MM-ddTHH:mm:ss; the T becomes a space.
