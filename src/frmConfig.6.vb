@@ -261,6 +261,7 @@ Partial Public Class frmConfig
         Dim targetMDBConn As OleDbCon = Nothing
         trendFolder = Nothing
         Dim sqlStr As String
+        Dim committed As Boolean = False
 
         Try
             targetMDBConn = New OleDbCon(g_Setting.DataLocation, "<db-password>", 1000, 10)
@@ -310,6 +311,7 @@ Partial Public Class frmConfig
                 ' Trend files are removed only after the commit, so a rolled-back delete never
                 ' leaves records without their files.
                 targetMDBConn.CommitTrans()
+                committed = True
 
                 If Not trendFolder Is Nothing Then
                     Dim i As Integer
@@ -322,10 +324,12 @@ Partial Public Class frmConfig
                     Next
                 End If
             Catch ex As Exception
-                ' The error is logged with its stack trace before the rollback and then raised
+                ' The error is logged with its stack trace before any rollback and then raised
                 ' again to the caller.
                 g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
-                targetMDBConn.RollbackTrans()
+                If Not committed Then
+                    targetMDBConn.RollbackTrans()
+                End If
                 Throw ex
             End Try
         Finally
