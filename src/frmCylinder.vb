@@ -101,6 +101,9 @@ Public Class frmCylinder
                 End If
             Loop
             CylinderTable.Close()
+        Catch
+            lvwCylinder.EndUpdate()
+            Throw
         Finally
             If Not Con Is Nothing Then Con.Disconnect()
         End Try
