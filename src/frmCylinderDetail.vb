@@ -185,6 +185,7 @@ Public Class frmCylinderDetail
 
             objGrp = CreateGraphics()
             g_ClsOther.FitWidth(objGrp, dgdGas, m_DvwGas)
+            objGrp.Dispose()
 
             m_DtbGasCombo.TableName = "GasCombo"
             m_DtbGasCombo.Clear()
@@ -694,6 +695,7 @@ Public Class frmCylinderDetail
         ' Column widths are refitted after every row change so the grid matches its new contents.
         Dim objGrp As Graphics = Me.CreateGraphics()
         g_ClsOther.FitWidth(objGrp, dgdGas, m_DvwGas)
+        objGrp.Dispose()
     End Sub
 
     Private Sub m_DtbGas_ColumnChanged(ByVal sender As Object, ByVal e As System.Data.DataColumnChangeEventArgs) Handles m_DtbGas.ColumnChanged
@@ -701,6 +703,7 @@ Public Class frmCylinderDetail
 
         Dim objGrp As Graphics = Me.CreateGraphics()
         g_ClsOther.FitWidth(objGrp, dgdGas, m_DvwGas)
+        objGrp.Dispose()
     End Sub
 
 #End Region
