@@ -276,12 +276,13 @@ Partial Public Class frmDevice
         '*** General, connection open
         Dim sqlCon As General.OleDbCon = New General.OleDbCon(g_SysDataLocation, "<password>", 1000, 10)
 
-        Dim sqlDtrSensor As OleDb.OleDbDataReader
+        Dim sqlDtrSensor As OleDb.OleDbDataReader = Nothing
         Dim dtrSensorRow As DataRow
         Dim i As Integer
         Dim sqlStr As String
 
         ' One sensor list per slot; m_DtbSensorNo must already be sized before this is called.
+        Try
         For i = 0 To UBound(m_DtbSensorNo)
 
             '*** Get sensor position data
@@ -339,9 +340,12 @@ Partial Public Class frmDevice
             sqlDtrSensor.Close()
         Next
 
+        Finally
         '*** Close connection
+        If Not (sqlDtrSensor Is Nothing) Then sqlDtrSensor.Close()
         sqlCon.Disconnect()
         sqlCon = Nothing
+        End Try
 
     End Sub
 
