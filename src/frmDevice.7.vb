@@ -16,6 +16,7 @@ Partial Public Class frmDevice
         Try
             Dim IsHc1 As Boolean
             Dim IsHc2 As Boolean
+            m_IsBumpVer = False
             Dim ado As OleDbDataReader
             Dim sql As String
             Cn = New OleDbCon(g_Setting.DataLocation, "DB_PASSWORD_PLACEHOLDER", 1000, 10)
@@ -175,7 +176,7 @@ Partial Public Class frmDevice
                     ' A null BUMP_INTERVAL marks a detector without bump support. m_IsBumpVer
                     ' controls the bump fields, the per-sensor bump lookup, the Last Bump Test
                     ' column and pnlOptionGX2009p2 in ToEditMode. Only GX-2009 sets the flag; for
-                    ' other models it keeps its previous value.
+                    ' other models it stays False, as cleared at the start of this method.
                     If ado.GetValue(34) Is DBNull.Value Then
                         m_IsBumpVer = False
                     Else
@@ -350,6 +351,7 @@ Partial Public Class frmDevice
                     sql += " WHERE TEST_NO = 0 "
                     sql += " AND SERIAL_NO = " + Cn.Val2SqlStr(txtSerialNo.Text)
                     sql += " AND SENSOR_NO = " + Cn.Val2SqlStr(ado.GetValue(10))
+                    sql += " ORDER BY TEST_DATE"
 
                     Dim cnt As OleDbDataReader = Cn.SelectSql(sql)
                     Do While cnt.Read
@@ -421,8 +423,9 @@ Partial Public Class frmDevice
         'DataGrid更新
         m_DtbSensorSetting.AcceptChanges()
         ' This runs only when loading succeeded. After an exception, it never runs.
-        Dim gr As Graphics = Me.CreateGraphics
-        g_ClsOther.FitWidth(gr, dgdSensorSetting, m_DvwSensorSetting)
+        Using gr As Graphics = Me.CreateGraphics
+            g_ClsOther.FitWidth(gr, dgdSensorSetting, m_DvwSensorSetting)
+        End Using
         ' The flags are cleared last, so the changes made while loading are not counted as user
         ' edits.
         m_IsModify = False
