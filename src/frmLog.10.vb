@@ -44,7 +44,7 @@ Partial Public Class frmLog
         Dim clm_sens As Integer
         Dim clm_unit As Integer
         Dim clm_dig As Integer
-        Dim SQLReader As OleDbDataReader
+        Dim SQLReader As OleDbDataReader = Nothing
         Dim lvitm As ListViewItem
         Dim intCnt As Short
         Dim lSensorNo As Short
@@ -59,7 +59,7 @@ Partial Public Class frmLog
         Dim sitme As ListViewItem.ListViewSubItem
         Dim sitmr As ListViewItem.ListViewSubItem
         Dim sitmb As ListViewItem.ListViewSubItem
-        Dim lvw As ListView
+        Dim lvw As ListView = Nothing
         Dim lstrNo As String
         Dim ldatDate As Date
         Dim lblJudge As Boolean
@@ -225,8 +225,10 @@ Partial Public Class frmLog
                     ' lblJudge holds the judge of the first row of this test. Any later sensor
                     ' that disagrees marks the whole test as PASS & FAIL in orange.
                     If SQLReader.GetValue(clm_judge) <> lblJudge Then
-                        lvitm.SubItems.Remove(lvitm.SubItems.Item(5))
-                        lvitm.SubItems.Insert(5, sitmw)
+                        If lvitm.SubItems.Item(5).Text = "PASS" OrElse lvitm.SubItems.Item(5).Text = "FAIL" Then
+                            lvitm.SubItems.Remove(lvitm.SubItems.Item(5))
+                            lvitm.SubItems.Insert(5, sitmw)
+                        End If
                         lvitm.BackColor = System.Drawing.Color.Orange
                     End If
 
@@ -353,6 +355,12 @@ Partial Public Class frmLog
 
         Finally
             ' Disconnect runs even when the query or the read fails.
+            If Not lvw Is Nothing Then
+                lvw.EndUpdate()
+            End If
+            If Not SQLReader Is Nothing Then
+                SQLReader.Close()
+            End If
             If Not conDB Is Nothing Then
 				conDB.Disconnect()
             End If
