@@ -197,13 +197,19 @@ Partial Public Class frmLog
             Loop
 
             m_CountPage += 1
-            ' Another page is requested only if the last line read was not empty and the stream
-            ' still has data.
-            If strData <> "" And m_SRforPrint.Peek > -1 Then
+            ' Another page is requested only if the page was filled and the stream still has
+            ' data.
+            If counter >= linesPerPage And m_SRforPrint.Peek > -1 Then
                 e.HasMorePages = True
             Else
                 e.HasMorePages = False
             End If
+
+            prtFontTitle.Dispose()
+            fnt.Dispose()
+            sb.Dispose()
+            p1.Dispose()
+            p2.Dispose()
 
         Catch Ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, Ex.Message & vbCrLf & Ex.StackTrace)
@@ -277,6 +283,9 @@ Partial Public Class frmLog
         ' The rule line is drawn two font heights below the label row.
         y = y + m_fntCalTest.GetHeight(e.Graphics) * 2
         e.Graphics.DrawLine(p1, e.MarginBounds.Left, y, e.MarginBounds.Right, y)
+        sb.Dispose()
+        p1.Dispose()
+        prtFontTitle.Dispose()
     End Sub
 
 
@@ -441,6 +450,7 @@ Partial Public Class frmLog
                 ' Cancel in the password dialog ends here. The Finally block still turns polling
                 ' back on.
                 If result = DialogResult.Cancel Then
+                    frmPass.Dispose()
                     Exit Sub
                 ElseIf result = DialogResult.Yes Then
                     adm = True
