@@ -88,6 +88,7 @@ Partial Public Class frmLog
 				frmPass = New frmPassword
 				dlgRes = frmPass.ShowDialog()
 				If dlgRes = Windows.Forms.DialogResult.Cancel Then
+					frmPass.Dispose()
 					Exit Sub
 				ElseIf dlgRes = Windows.Forms.DialogResult.Yes Then
 					bType = True
