@@ -80,7 +80,11 @@ Partial Public Class frmLog
             End If
 
             'Store the filter paths
-            strNodePath = tvwHistory.SelectedNode.FullPath
+            If tvwHistory.SelectedNode Is Nothing Then
+                strNodePath = ""
+            Else
+                strNodePath = tvwHistory.SelectedNode.FullPath
+            End If
             strFromPath = strNodePath
             oSelectedNode = tvwHistory.SelectedNode
             ' The list item's image index is read even for group deletes, so m_lastSelectedIndex
