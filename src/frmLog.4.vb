@@ -436,9 +436,8 @@ Partial Public Class frmLog
 
 			objList.Close()
 
-            Me.tvwHistory.EndUpdate()
-
         Finally
+            Me.tvwHistory.EndUpdate()
 			'------------------------------------------------------------------------------------
 			If cn IsNot Nothing Then
 				' Runs in Finally, so the connection is closed even when the query or tree build
@@ -595,11 +594,12 @@ Partial Public Class frmLog
                 End If
             End If
 
-            m_DoNotExec = False
         Catch ex As Exception
             Call g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message + vbCrLf + ex.StackTrace)
             strMessage = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            m_DoNotExec = False
         End Try
     End Sub
     
