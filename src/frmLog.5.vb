@@ -33,6 +33,7 @@ Partial Public Class frmLog
 			End If
 
 		Catch ex As Exception
+			m_DoNotExec = False
 			g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
 			msg = g_ClsAppMessage.GetMessage("Message000")
 			MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
