@@ -294,6 +294,8 @@ Partial Public Class frmLog
                                 Item = lvwHistory.Items.Add(Format(SNCount, "0000"), 14)
                             ElseIf rs.GetValue(idxModel) = "GX-2009" Then
                                 Item = lvwHistory.Items.Add(Format(SNCount, "0000"), 19)
+                            Else
+                                Item = lvwHistory.Items.Add(Format(SNCount, "0000"))
                             End If
 
                         Else
@@ -303,6 +305,8 @@ Partial Public Class frmLog
                                 Item = lvwHistory.Items.Add(Format(SNCount, "0000"), 1)
                             ElseIf rs.GetValue(idxModel) = "GX-2009" Then
                                 Item = lvwHistory.Items.Add(Format(SNCount, "0000"), 18)
+                            Else
+                                Item = lvwHistory.Items.Add(Format(SNCount, "0000"))
                             End If
 
                         End If
