@@ -335,6 +335,7 @@ Partial Public Class frmLog
                 pdcHist.Print()
             Catch exptn As Win32Exception
                 Debug.WriteLine(exptn.ErrorCode)
+                Throw
             End Try
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
@@ -628,6 +629,13 @@ Partial Public Class frmLog
             strMessage = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMessage, Application.ProductName, _
                                   MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If fntHeaderTitle IsNot Nothing Then fntHeaderTitle.Dispose()
+            If fntHeaderDateTime IsNot Nothing Then fntHeaderDateTime.Dispose()
+            If fntData IsNot Nothing Then fntData.Dispose()
+            If brh IsNot Nothing Then brh.Dispose()
+            If penThin IsNot Nothing Then penThin.Dispose()
+            If penThick IsNot Nothing Then penThick.Dispose()
         End Try
     End Sub
 
