@@ -490,6 +490,7 @@ Partial Public Class frmMain
                             OleDbCon1.ExecuteSql(SQL)
                         End If
                     Next
+                    Throw
                 End Try
             Finally
 
