@@ -36,11 +36,14 @@ Partial Public Class frmMain
                     ' entry in turn. An entry in the hour just before tmpTime pushes the time one
                     ' hour earlier. For example, 14:00:20 with entries at 13:30 and 12:45 moves to
                     ' 13:00:20, then to 12:00:20.
-                    While rsTmp.Read()
-                        tmpTimeSpan = tmpTime.Subtract(rsTmp.GetValue(0))
-                        If tmpTimeSpan.TotalHours >= 0 And tmpTimeSpan.TotalHours < 1 Then tmpTime = DateAdd(Microsoft.VisualBasic.DateInterval.Hour, -1, tmpTime)
-                    End While
-                    rsTmp.Close()
+                    Try
+                        While rsTmp.Read()
+                            tmpTimeSpan = tmpTime.Subtract(rsTmp.GetValue(0))
+                            If tmpTimeSpan.TotalHours >= 0 And tmpTimeSpan.TotalHours < 1 Then tmpTime = DateAdd(Microsoft.VisualBasic.DateInterval.Hour, -1, tmpTime)
+                        End While
+                    Finally
+                        rsTmp.Close()
+                    End Try
                     ' Puts the device clock in the middle of the chosen hour, so 12:00:20 becomes
                     ' 12:30:20.
                     tmpTime = DateAdd(Microsoft.VisualBasic.DateInterval.Minute, 30, tmpTime)
