@@ -315,6 +315,7 @@ Partial Public Class frmMain
 
                         Dim ci As Short = 0
                         Dim nni As Short
+                        calList = Nothing
                         While myReader.Read
                             ReDim Preserve calList(ci)
                             udpDatetime = myReader.GetValue(0)
@@ -357,7 +358,7 @@ Partial Public Class frmMain
 
                         myReader.Close()
 
-                        For nni = 0 To calList.GetUpperBound(0)
+                        For nni = 0 To If(calList Is Nothing, -1, calList.GetUpperBound(0))
                             SqlStr = "INSERT INTO " & "T_CALLOG" & " ("
                             SqlStr = SqlStr & " ID, SERIAL_NO, SENSOR_NO, CAL_NO, CAL_DATE, CAL_DATE_PC,"
                             SqlStr = SqlStr & " BEFORE_CAL, AFTER_CAL, JUDGE, SEND_NO"
