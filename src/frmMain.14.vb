@@ -97,8 +97,7 @@ Partial Public Class frmMain
                 If errCode <> 0 Then
                     tempStr = g_ClsAppMessage.GetMessage("Message061")
                     WriteLogList(1, tempStr)
-                    device.err = -5
-                    Err.Raise(-2147220991,  , tempStr)
+                    Return -2
                 End If
             End If
             System.Threading.Thread.Sleep(1000)
@@ -199,7 +198,7 @@ Partial Public Class frmMain
         Dim gasBitNum As Integer
         Dim cnt As Integer
         Dim rowCnt As Integer
-        Dim gasKey4Str() As String = Nothing
+        Dim gasKey4Str() As String = New String() {}
         Dim dr As DataRow = Nothing
         Dim rowItem As DataRow = Nothing
         Dim yj As Integer
