@@ -436,6 +436,7 @@ Partial Public Class frmMain
                                         ' densities. Only sensors that receive this gas get the
                                         ' cylinder concentration.
                                         Dim d As Single() = New Single(0 To c.SensorCmdCount - 1) {}
+                                        dBumpAlarm = nAlarmVal
                                         For n = 1 To c.SensorCmdCount
                                             If c.Model = "GX-2009" Then
                                                 d(n - 1) = c.AutoCALDensity.Read.SensorValue(n - 1)
@@ -491,20 +492,30 @@ Partial Public Class frmMain
                                                                   c.BumpCond.BumpFailCal _
                                             )
                                         If result <> 0 Then
-                                            ' Return -1 leaves the whole function from inside the
-                                            ' transaction block. The Finally below still commits
-                                            ' and disconnects, but the valve, pump, LED and status
-                                            ' handling after the gas loop does not run for any
-                                            ' device.
-                                            Return -1
+                                            ' A failed write marks only this device, so the other
+                                            ' devices and the valve, pump, LED and status handling
+                                            ' after the gas loop still run.
+                                            msg = g_ClsAppMessage.GetMessage("Message061")
+                                            Call WriteLogList(1, msg)
+
+                                            c.err = -5
+                                            Err.Raise(vbObjectError + 513, , msg)
                                         End If
                                         result = c.FlushMemoryDataUpdate()
                                         If result <> 0 Then
-                                            Return -1
+                                            msg = g_ClsAppMessage.GetMessage("Message061")
+                                            Call WriteLogList(1, msg)
+
+                                            c.err = -5
+                                            Err.Raise(vbObjectError + 513, , msg)
                                         End If
                                         result = c.BumpExec()
                                         If result <> 0 Then
-                                            Return -1
+                                            msg = g_ClsAppMessage.GetMessage("Message061")
+                                            Call WriteLogList(1, msg)
+
+                                            c.err = -5
+                                            Err.Raise(vbObjectError + 513, , msg)
                                         End If
                                         ' The auto-calibration densities are restored from
                                         ' AutoCALDensity.Read, the same source d was seeded from.
@@ -523,11 +534,19 @@ Partial Public Class frmMain
                                                                   c.BumpCond.BumpFailCal _
                                             )
                                         If result <> 0 Then
-                                            Return -1
+                                            msg = g_ClsAppMessage.GetMessage("Message061")
+                                            Call WriteLogList(1, msg)
+
+                                            c.err = -5
+                                            Err.Raise(vbObjectError + 513, , msg)
                                         End If
                                         result = c.FlushMemoryDataUpdate()
                                         If result <> 0 Then
-                                            Return -1
+                                            msg = g_ClsAppMessage.GetMessage("Message061")
+                                            Call WriteLogList(1, msg)
+
+                                            c.err = -5
+                                            Err.Raise(vbObjectError + 513, , msg)
                                         End If
                                         For n = 1 To sql.Length
                                             If sql.Substring(sql.Length - n, 1) = "1" Then
@@ -654,6 +673,8 @@ noissue:
                             ' Visible_flg is True whenever the query returns a row. The
                             ' CALIBRATION value itself is not read.
                             Visible_flg = rs.Read
+                            rs.Close()
+                            dbcon.Disconnect() : dbcon = Nothing
 
                             ' Detectors that failed on this gas switch to Calibration.
                             ' hasCalibration is never cleared, so it stays True for later gases
@@ -772,10 +793,11 @@ noissue:
                             If c.Model = "GX-2003" Then result = c.FlammablePatternWrite(c.intTmp)
                         End If
                     Next
+                    Throw
                 End Try
             Finally
                 ' Records written so far are committed even when the run failed part way.
-                db.CommitTrans()
+                If Not db Is Nothing Then db.CommitTrans()
                 If Not db Is Nothing Then db.Disconnect() : db = Nothing
             End Try
 
