@@ -117,6 +117,10 @@ Partial Public Class frmMain
                                         objTmpGX = New DeviceGX2003(intCradle)
                                     Case "GX-2009"
                                         objTmpGX = New DeviceGX2009(intCradle)
+                                    Case Else
+                                        objTmpGX = Nothing
+                                        strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), intCradle - 1, "", "")
+                                        Err.Raise(vbObjectError + 513, , strMessage)
                                 End Select
                                 ' The new object is added before its serial is known. ID -1 marks
                                 ' it as provisional. It is removed by RemoveByID(-1) on the keep
