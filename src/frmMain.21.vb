@@ -41,11 +41,12 @@ Partial Public Class frmMain
                     dev.Downloaded = False
                     logMsg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message570"), dev.SerialNo, "", "")
                     WriteLogList(1, logMsg)
+                    Return ret
                 End If
             End If
 
-            ' The connection opens even when the flash dump failed, so the file reads still run
-            ' against whatever file exists.
+            ' The connection opens only after any flash dump has succeeded, so the file reads run
+            ' against the freshly written file.
             OleDbCon = New OleDbCon(g_Setting.DataLocation, "<db-password>", 1000, 10)
             If dev.Model = "GX-2009" Then
                 Dim id As Integer = dev.ID
@@ -148,6 +149,7 @@ Partial Public Class frmMain
                 OleDbCon = Nothing
             End If
         End Try
+        Return ret
     End Function
 
     ''' <summary>
@@ -196,9 +198,10 @@ Partial Public Class frmMain
                 SQL &= " AND QS.SERIAL_NO = QC.SERIAL_NO AND QS.SENSOR_NO = QC.SENSOR_NO"
 
                 lastTestDate = OleDbCon.SelectSqlScalar(SQL)
-                ' AndAlso keeps CDate from being evaluated when auto bump testing is off, so a
-                ' device with no calibration record then goes straight to CheckCalibrationDate.
+                ' AndAlso keeps CDate from being evaluated when auto bump testing is off or there
+                ' is no calibration record, so such a device goes straight to CheckCalibrationDate.
                 If g_Setting.AutoBumpTest = True _
+                AndAlso Not lastTestDate Is DBNull.Value _
                 AndAlso Now > CDate(lastTestDate).AddDays(CDbl(g_Setting.BumpTestInterval)) Then
                     m_AutoProcessTime = Now.AddSeconds(CDbl(g_Setting.WaitingTimeForAutoProcess))
                     dev.Status = BaseDevice.EnumStatus.BumpStandby
@@ -335,9 +338,10 @@ Partial Public Class frmMain
             fs = New FileStream(sfdSample.FileName, FileMode.Create)
             ' The list is written in the system ANSI code page, not the UTF-8 used inside the
             ' memory stream. Characters outside that code page are replaced.
-            Dim sw As New StreamWriter(fs, System.Text.Encoding.Default)
-            sw.Write(datas)
-            sw.Close()
+            Using sw As New StreamWriter(fs, System.Text.Encoding.Default)
+                sw.Write(datas)
+                sw.Close()
+            End Using
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             msg = g_ClsAppMessage.GetMessage("Message000")
