@@ -107,13 +107,13 @@ Partial Public Class frmMain
                     intIndex += 1
                     intRows += 1
                     ' A page break is counted only while more rows remain. Each later page
-                    ' reserves another 4 lines and starts its row count at 5.
+                    ' reserves another 4 lines and starts its row count at 4.
                     If (intRows > (lngPrintLineCount - 1)) And m_SRforPrint.Peek() > -1 Then
                         '                Top Margin + DateTimeLine + PageLine + ColName + Last Line
                         ret += 3
                         ' Upper Header( Title  + Date  + Blank Line ) + Footer
                         ret += 1
-                        intRows = 5
+                        intRows = 4
                         m_TotalPage += 1
                     End If
                 Loop
@@ -218,6 +218,15 @@ Partial Public Class frmMain
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, exCom.Message & vbNewLine & exCom.StackTrace)
             msgStr = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msgStr, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not fntHead Is Nothing Then fntHead.Dispose()
+            If Not fntCol Is Nothing Then fntCol.Dispose()
+            If Not brsPrint Is Nothing Then brsPrint.Dispose()
+            If Not penLine Is Nothing Then penLine.Dispose()
+            If Not penBox Is Nothing Then penBox.Dispose()
+            If Not penFooter Is Nothing Then penFooter.Dispose()
+            If Not sfNear Is Nothing Then sfNear.Dispose()
+            If Not sfFar Is Nothing Then sfFar.Dispose()
         End Try
 
     End Sub
@@ -532,6 +541,8 @@ Partial Public Class frmMain
             End If
             firstForm.btnOK.Text = msgStr
             firstForm.Refresh()
+        Else
+            frmStatus.Dispose()
         End If
     End Sub
 #End Region
