@@ -401,7 +401,7 @@ Partial Public Class frmMain
 
             Try
                 fHasPowerOffDevice = False
-                For i = 0 To g_Stations.ItemFromAddress(1).Devices.Count - 1
+                For i = g_Stations.ItemFromAddress(1).Devices.Count - 1 To 0 Step -1
                     device = g_Stations.ItemFromAddress(1).Devices(i)
                     If device.IsAutoPowerOff Then
                         If device.Status = BaseDevice.EnumStatus.Standby Or _
