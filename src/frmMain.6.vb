@@ -66,6 +66,7 @@ Partial Public Class frmMain
             lvwDevice.EndUpdate()
             lvwDevice.Refresh()
         Catch ex As Exception
+            lvwDevice.EndUpdate()
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             Dim strMessage As String = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -364,6 +365,7 @@ Partial Public Class frmMain
             ' Cancel aborts. Yes sets blnNeedPw, and any other result clears it.
             dlgResult = frmPassword.ShowDialog()
             If dlgResult = DialogResult.Cancel Then
+                frmPassword.Dispose()
                 Exit Sub
             ElseIf dlgResult = DialogResult.Yes Then
                 blnNeedPw = True
