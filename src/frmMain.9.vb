@@ -102,6 +102,9 @@ Partial Public Class frmMain
                             strTmp = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message583"), (DeviceID - 1).ToString, "", "")
                             WriteLogList(1, strTmp)
                             g_Stations.ItemFromAddress(1).CradleStatus(DeviceID - 1) = BaseStation.EnumStatus.STS_ERROR
+                            If Not blnTmp Then
+                                shtRetTmp -= 1
+                            End If
                         End If
                         If blnTmp Then
                             ret = g_Stations.ItemFromAddress(1).CradleLEDWrite(DeviceID, BaseStation.EnumLED.OFF)
@@ -124,8 +127,8 @@ Partial Public Class frmMain
                         Thread.Sleep(1000)
                     End If
                 Next
-                ' shtRetTmp is only decremented in the completion branch, so the loop ends only
-                ' once every cradle that accepted the reset has reported completion.
+                ' shtRetTmp is decremented when a cradle completes or fails, so the loop ends only
+                ' once every cradle that accepted the reset has reported completion or an error.
                 If shtRetTmp = 0 Then
                     Return
                 End If
@@ -174,6 +177,7 @@ Partial Public Class frmMain
             mniPowerOff.Enabled = False
             mniDownload.Enabled = False
             mniClearLogs.Enabled = False
+            mniDischarge.Enabled = False
 
             ' The loop walks the selection backwards and overwrites mniDischarge each time. Its
             ' final state therefore follows the lowest-indexed docked instrument row.
@@ -229,7 +233,7 @@ Partial Public Class frmMain
                         mniDischarge.Enabled = False
                         ' CradleStatus is indexed by the channel text directly here. ExecReset
                         ' uses DeviceID - 1 with DeviceID = channel + 1, which is the same slot.
-                        If g_Stations.ItemFromAddress(1).CradleStatus(DeviceID) = BaseStation.EnumStatus.STS_ERROR Then
+                        If DeviceID <> -1 AndAlso g_Stations.ItemFromAddress(1).CradleStatus(DeviceID) = BaseStation.EnumStatus.STS_ERROR Then
                             blnFindErrorDevice = True
                         End If
                     End If
@@ -262,7 +266,7 @@ Partial Public Class frmMain
                         mniDownload.Enabled = False
                         mniClearLogs.Enabled = False
                         mniDischarge.Enabled = False
-                        If g_Stations.ItemFromAddress(1).CradleStatus(DeviceID) = BaseStation.EnumStatus.STS_ERROR Then
+                        If DeviceID <> -1 AndAlso g_Stations.ItemFromAddress(1).CradleStatus(DeviceID) = BaseStation.EnumStatus.STS_ERROR Then
                             blnFindErrorDevice = True
                         End If
                     End If
