@@ -119,6 +119,7 @@ Public Class frmSolenoid
         Dim gcg As Graphics = Me.CreateGraphics
 
         g_ClsOther.FitWidth(gcg, dgdSolenoid, m_DvwSolenoid)
+        gcg.Dispose()
 
         dgdSolenoid.AllowDrop = True
         ' The combo is made a child of the grid so that cell bounds, which are in grid
@@ -276,9 +277,9 @@ Public Class frmSolenoid
                             sSql += " CYLINDERNO = " & dbCon.Val2SqlStr(CInt(stCylinder.Substring(0, InStr(stCylinder, " ") - 1)))
                         End If
 
-                        ' Expects a "GAS n" label and reads only the character at index 4, so "GAS
+                        ' Expects a "GAS n" label and reads the number from index 4 on, so "GAS
                         ' 2" gives 2 + 1 = SOLENOIDNO 3. This inverts the mapping made at load.
-                        nSolenoidNo = CInt(Drw("SolenoidNo").Substring(4, 1)) + 1
+                        nSolenoidNo = CInt(Drw("SolenoidNo").Substring(4)) + 1
                         sSql += " WHERE SOLENOIDNO = " & nSolenoidNo
 
                         dbCon.ExecuteSql(sSql)
@@ -554,6 +555,11 @@ Public Class frmSolenoid
             ' cell.
             dgCell = New DataGridCell(dgdSolenoid.HitTest(Pnt.X, Pnt.Y).Row, 1)
 
+            ' A drop outside any row gives -1.
+            If dgCell.RowNumber = -1 Then
+                Exit Sub
+            End If
+
             ' A drop on row 0, the AIR line, is refused in the same way as the drop-down.
             If dgCell.RowNumber = 0 Then
                 cmbCylinder.Visible = False
@@ -707,6 +713,7 @@ Public Class frmSolenoid
         Dim gcg As Graphics = Me.CreateGraphics
 
         g_ClsOther.FitWidth(gcg, dgdSolenoid, m_DvwSolenoid)
+        gcg.Dispose()
 
     End Sub
 
@@ -719,6 +726,7 @@ Public Class frmSolenoid
         Dim gcg As Graphics = Me.CreateGraphics
 
         g_ClsOther.FitWidth(gcg, dgdSolenoid, m_DvwSolenoid)
+        gcg.Dispose()
 
     End Sub
 
