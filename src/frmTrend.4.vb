@@ -230,7 +230,9 @@ Partial Public Class frmTrend
                     Dim g As Graphics
 
                     g = sender.CreateGraphics
-                    hdc = g.GetHdc()
+                    Try
+                        hdc = g.GetHdc()
+                        Try
 
                     ' Raster op 7 is R2_XORPEN in GDI. Drawing the same rectangle twice in this
                     ' mode restores the pixels underneath, which is how the rubber band is erased
@@ -246,7 +248,12 @@ Partial Public Class frmTrend
                     Rectangle(hdc, m_P1.X, m_P1.Y, p2.X, p2.Y)
 
                     SelectObject(hdc, GetStockObject(4))
-                    g.ReleaseHdc(hdc)
+                        Finally
+                            g.ReleaseHdc(hdc)
+                        End Try
+                    Finally
+                        g.Dispose()
+                    End Try
 
                     m_P2.X = p2.X
                     m_P2.Y = p2.Y
@@ -263,7 +270,6 @@ Partial Public Class frmTrend
         Dim i As Int32
         Dim message As String
         Dim P1 As Point, P2 As Point
-        Dim g As Graphics
         Dim p3 As Point
 
         Try
@@ -327,7 +333,6 @@ Partial Public Class frmTrend
                         Else
                             P2.Y = e.Y
                         End If
-                        g = sender.CreateGraphics
                         i = 0
                         ' Rejects the zoom if any captioned series would span less than 1% of its
                         ' DefMaxY. For example, with DefMaxY 500 the Y span must be at least 5.
