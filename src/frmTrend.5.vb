@@ -133,11 +133,13 @@ Partial Public Class frmTrend
                 AddHandler The_PDCList.PrintPage, AddressOf pdcList_Print
                 'Print 실행
                 Try
-                    ' A Win32Exception from Print is only written to debug output and the user
-                    ' sees no message.
+                    ' A Win32Exception from Print is written to debug output and reported to the
+                    ' user.
                     The_PDCList.Print()
                 Catch ex As System.ComponentModel.Win32Exception
                     Debug.WriteLine(ex.ErrorCode)
+                    The_Message = g_ClsAppMessage.GetMessage("Message000")
+                    MessageBox.Show(The_Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             Else
                 '출력할 그림 설정
@@ -234,6 +236,8 @@ Partial Public Class frmTrend
                 DrawGraph(False)
                 'Save BMP file
                 The_Bitmap.Save(The_SaveFile.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                The_Graphics.Dispose()
+                The_Bitmap.Dispose()
             End If
 
         Catch tmpException As Exception
@@ -277,6 +281,8 @@ Partial Public Class frmTrend
 
                 'Clipboard setting summary
                 Clipboard.SetDataObject(The_Bitmap, True)
+                The_Graphics.Dispose()
+                The_Bitmap.Dispose()
             End If
         Catch tmpException As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, tmpException.Message & vbCrLf & tmpException.StackTrace)
@@ -690,6 +696,14 @@ Partial Public Class frmTrend
             Else
                 e.HasMorePages = False
             End If
+
+            The_FontHeader.Dispose()
+            The_FontHeader2.Dispose()
+            The_Brush.Dispose()
+            The_Pen.Dispose()
+            The_PenHeader.Dispose()
+            The_Sf1.Dispose()
+            The_Sf2.Dispose()
 
         Catch tmpException As Exception
             ' After an error HasMorePages keeps its default of False, so printing stops at this
