@@ -24,6 +24,7 @@ Partial Public Class frmTrend
     '''Print graphics for LogGraph
     '''</summary>
     Private Sub pdcGraph_Print(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim lblPrint As Integer = m_Graph.MarginTop
         Try
             Dim numOfLine As Integer
             Dim brushBlack As New System.Drawing.SolidBrush(System.Drawing.Color.Black)
@@ -44,7 +45,6 @@ Partial Public Class frmTrend
             Dim lineHeigh As Integer
             Dim cnt_row As Integer                          '行数カウント
 
-            Dim lblPrint As Integer
             Dim PosY As Integer
 
             m_Graph.Graphics = e.Graphics
@@ -105,11 +105,20 @@ Partial Public Class frmTrend
             DrawReportHeader(numOfLine, e)
             m_Graph.MarginTop = lblPrint
 
+            brushBlack.Dispose()
+            fontHeader1.Dispose()
+            fontHeader2_bold.Dispose()
+            fontHeader2.Dispose()
+            sfLeft.Dispose()
+            sfRight.Dispose()
+
 
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
             Dim msg As String = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            m_Graph.MarginTop = lblPrint
         End Try
     End Sub
 
@@ -217,6 +226,12 @@ Partial Public Class frmTrend
         e.Graphics.DrawLine(penBold, e.MarginBounds.Left, PosY, e.MarginBounds.Right, PosY)
 
         cnt_r = cnt_r + 2
+
+        br.Dispose()
+        sfRight.Dispose()
+        sfLeft.Dispose()
+        penThin.Dispose()
+        penBold.Dispose()
 
     End Sub
 
