@@ -72,13 +72,13 @@ Partial Public Class frmTrend
                     value = value & " AND SENSOR_NO = " & Me.m_Graph.PointDatas(i - 1).SensorNo
                     ' Single quotes are doubled so the quoted SAM_ID literal stays intact.
                     value = value & " AND SAM_ID = '" & Replace(Me.m_LogSamID, "'", "''") & "'"
-                    value = value & " ORDER BY EVENT_DATE)"
+                    value = value & " ORDER BY SAM_DATE)"
                     value = value & " AND TE.EVENT_DATE <= "
                     value = value & " (SELECT TOP 1 SAM_DATE FROM T_LOG"
                     value = value & " WHERE ID = " & Me.m_LogID
                     value = value & " AND SENSOR_NO = " & Me.m_Graph.PointDatas(i - 1).SensorNo
                     value = value & " AND SAM_ID = '" & Replace(Me.m_LogSamID, "'", "''") & "'"
-                    value = value & " ORDER BY EVENT_DATE DESC)"
+                    value = value & " ORDER BY SAM_DATE DESC)"
                     If i > 1 Then
                         value = value & ")"
                     End If
@@ -210,7 +210,7 @@ Partial Public Class frmTrend
                 FileOpen(j, fpath, OpenMode.Binary, OpenAccess.Read)
                 ' Each record is a Date (8 bytes) plus four Singles (4 × 4), which is 24 bytes. A
                 ' 2400-byte file gives 100 records.
-                sizedata = LOF(j) / 24
+                sizedata = LOF(j) \ 24
                 If sizedata <> 0 Then
                     ReDim Me.m_Graph.DataDate(TmpCount + sizedata - 1)
                     ReDim Me.m_Graph.DataType(TmpCount + sizedata - 1)
