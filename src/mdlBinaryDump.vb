@@ -104,6 +104,7 @@ Public Module mdlBinaryDump
 
         Dim fno As Integer = FreeFile()
         FileOpen(fno, fpath, OpenMode.Binary, OpenAccess.Read)
+        Try
 
         z_address = AlarmTrendSectorEp
 
@@ -188,7 +189,9 @@ Public Module mdlBinaryDump
 
         End If
 
-        FileClose(fno)
+        Finally
+            FileClose(fno)
+        End Try
 
     End Sub
 
@@ -204,6 +207,7 @@ Public Module mdlBinaryDump
 
         Dim fno As Integer = FreeFile()
         FileOpen(fno, fpath, OpenMode.Binary, OpenAccess.Read)
+        Try
 
         z_address = IntervalSectorEp
 
@@ -266,7 +270,7 @@ Public Module mdlBinaryDump
                 Else
                     If z_address = IntervalSectorSp Then
                         rec_type = 2
-                        eSec = IntervalSectorEp + IntervalSectorSz - 1
+                        eSec = IntervalSectorEp - IntervalSectorSz
                     Else
                         rec_type = 3
                         eSec = z_address - IntervalSectorSz
@@ -284,7 +288,9 @@ Public Module mdlBinaryDump
 
         End If
 
-        FileClose(fno)
+        Finally
+            FileClose(fno)
+        End Try
 
     End Sub
 
