@@ -638,8 +638,7 @@ Public Class Station2003
             End If
             Return m_Complete.Complete
         Catch ex As Exception
-            ' An exception reports True and leaves m_Complete unchanged.
-            Return True
+            Return False
         End Try
 
     End Function
