@@ -1,8 +1,7 @@
-' Gas supply, calibration and bump tests (issue 6), through frmMain and its windows against the
-' stand-in station (stubs/Station): solenoids and cylinders (J22, J23), manual calibration (J6),
-' manual bump test with the "auto" box (J7), the automatic run of a due detector (J3), cancel (J8),
-' the results window and its log (J9), the repeat test (J10), and a run with low flow and a
-' detector taken out.
+' Gas supply, calibration and bump tests, through frmMain and its windows against the stand-in
+' station (stubs/Station): solenoids and cylinders, manual calibration, manual bump test with the
+' "auto" box, the automatic run of a due detector, cancel, the results window and its log, the
+' repeat test, and a run with low flow and a detector taken out.
 Imports System.Reflection
 
 Public Class GasTests

@@ -1,4 +1,4 @@
-' The log window (frmLog with its LogHeader) and the trend window (frmTrend) (issue 8: J30-J33),
+' The log window (frmLog with its LogHeader) and the trend window (frmTrend),
 ' through their own controls, on logs stored by the device and gas jobs' own code: detectors docked
 ' in the stand-in station, bump-tested and calibrated from its cylinder, and their logs downloaded,
 ' all from the main window.
