@@ -214,6 +214,9 @@ Public Class GasTests
         Assert.Equal({"1 True", "2 True", "3 True"}, Host.Rows(g_Setting.DataLocation, "SELECT SENSOR_NO, JUDGE FROM T_TESTLOG WHERE TEST_DATE_PC >= " & log.Val2SqlStr(docked) & " ORDER BY SENSOR_NO"))
         Assert.Equal(0, Host.Ui(Function() result.lvwBump.Items.Count))
         Assert.Equal({BaseDevice.EnumStatus.BumpSuccess}, Statuses())
+        ' A new detector, with neither bump test nor calibration on record, is not due.
+        Host.Station("C1 " & GX2003, "C2 GX-2003 A0300002", "S2 HC=50 OXY=12.0 H2S=25 CO=50")
+        Host.WaitUntil(Function() Statuses().Length = 2 AndAlso Statuses()(1) = BaseDevice.EnumStatus.Standby, 60)
     End Sub
 
     Public Shared Sub Cancel()
@@ -289,26 +292,28 @@ Public Class GasTests
     End Sub
 
     Public Shared Sub FlowAndTakenOut()
-        Dim lines As String() = {"C1 GX-2003 A0300001", "C2 GX-2003 A0300002", "C3 GX-2003 A0300003", "S2 HC=50 OXY=12.0 H2S=25 CO=50"}
+        Dim lines As String() = {"C1 GX-2003 A0300001", "C2 GX-2003 A0300002", "C3 GX-2003 A0300003", "C4 " & GX2009, "S2 HC=50 OXY=12.0 H2S=25 CO=50"}
         ' A silent detector is given up after one try of 1 s; one sample out of the flow range fails.
         Start(lines.Concat({"Communication/TimeOutA=1", "ParameterSetting/MaxRetry=1", "Communication/TimeOutB=0"}).ToArray())
         ' Cradle 1 gets too little flow (channel 7 of its A/D values below the station's CP range);
-        ' the detector in cradle 2 is taken out as the gas is turned on.
+        ' the detector in cradle 2 is taken out as the gas is turned on; the GX-2009 in cradle 4
+        ' does not answer its bump settings.
         StationSim.Noise = Function(text, isReply)
-                               If Not isReply AndAlso text.Substring(5, 7) = "BC,W,01" Then Host.Station(lines(0), lines(2), lines(3))
+                               If Not isReply AndAlso text.Substring(5, 7) = "BC,W,01" Then Host.Station(lines(0), lines(2), lines(3), lines(4))
+                               If Not isReply AndAlso text.Substring(3, 6) = "04BU,W" Then Return Nothing
                                If Not isReply OrElse text.Substring(3, 7) <> "01HA,R," Then Return text
                                Dim body As String = text.Substring(0, text.LastIndexOf(","c) + 1) & "0010" & ChrW(3)
                                Return body & g_Stations.ItemFromAddress(1).CalculateSum(body) & ChrW(4)
                            End Function
-        Run(g_MainForm.btnBump, "A0300001", "A0300002", "A0300003")
+        Run(g_MainForm.btnBump, "A0300001", "A0300002", "A0300003", "B0900001")
         Dim result As frmStatus = Results()
         StationSim.Noise = Nothing
-        Assert.Equal({"A0300001 -4 False", "A0300002 -5 False"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, TEST_RESULT, JUDGE FROM T_TESTLOG WHERE SENSOR_NO = 0 ORDER BY SERIAL_NO"))
+        Assert.Equal({"A0300001 -4 False", "A0300002 -5 False", "B0900001 -5 False"}, Host.Rows(g_Setting.DataLocation, "SELECT SERIAL_NO, TEST_RESULT, JUDGE FROM T_TESTLOG WHERE SENSOR_NO = 0 ORDER BY SERIAL_NO"))
         Assert.Equal({"True"}, Host.Rows(g_Setting.DataLocation, "SELECT DISTINCT JUDGE FROM T_TESTLOG WHERE SERIAL_NO = 'A0300003' AND TEST_NO <> 0"))
-        Assert.Equal({"0 A0300001 USER INSUFFICIENT FLOW", "1 A0300002 USER COMMUNICATION ERROR"}, Listed(result.lvwBump))
+        Assert.Equal({"0 A0300001 USER INSUFFICIENT FLOW", "1 A0300002 USER COMMUNICATION ERROR", "3 B0900001 USER COMMUNICATION ERROR"}, Listed(result.lvwBump))
         ' Once polled again, the detector taken out is gone from the station.
-        Host.WaitUntil(Function() Statuses().Length = 2, 30)
-        Assert.Equal({BaseDevice.EnumStatus.BumpError, BaseDevice.EnumStatus.BumpSuccess}, Statuses())
+        Host.WaitUntil(Function() Statuses().Length = 3, 30)
+        Assert.Equal({BaseDevice.EnumStatus.BumpError, BaseDevice.EnumStatus.BumpSuccess, BaseDevice.EnumStatus.BumpError}, Statuses())
     End Sub
 
     ''' <summary>
