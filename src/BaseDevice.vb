@@ -178,7 +178,7 @@ Public MustInherit Class BaseDevice
     '243 command
     Protected m_Complete As StructureCommandResponse18
     '225 command
-    Protected m_BalvePomp As StructureCommandResponse4
+    Protected m_ValvePump As StructureCommandResponse4
     '181 command
     Protected m_ZeroCalibrationResult As StructureCommandResponse1
     '161 command
@@ -752,9 +752,9 @@ Public MustInherit Class BaseDevice
         End Get
     End Property
 
-    Public ReadOnly Property BalvePomp() As StructureCommandResponse4
+    Public ReadOnly Property ValvePump() As StructureCommandResponse4
         Get
-            Return m_BalvePomp
+            Return m_ValvePump
         End Get
     End Property
 
@@ -1068,9 +1068,9 @@ Public MustInherit Class BaseDevice
     Public MustOverride Function CheckComplete(ByVal cmd As String) As Boolean
 #End Region
 
-#Region "BalvePomp"
-    Public MustOverride Function BalvePompRead() As Integer
-    Public MustOverride Function BalvePompWrite(ByVal value As Integer) As Integer
+#Region "ValvePump"
+    Public MustOverride Function ValvePumpRead() As Integer
+    Public MustOverride Function ValvePumpWrite(ByVal value As Integer) As Integer
 #End Region
 #Region "ZeroCalibrationResult"
     Public MustOverride Function ZeroCalibrationResultRead() As Integer

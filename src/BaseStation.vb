@@ -196,7 +196,7 @@ Public MustInherit Class BaseStation : Inherits BaseCommunication
 #End Region
 
 #Region "62: Balve Pomp"
-    Protected m_BalvePomp As StructureCommandResponse4
+    Protected m_ValvePump As StructureCommandResponse4
 #End Region
 
 #Region "63: Flow Value Threshold"
@@ -352,9 +352,9 @@ Public MustInherit Class BaseStation : Inherits BaseCommunication
 #End Region
 
 #Region "62: Balve Pomp"
-    Public ReadOnly Property BalvePomp() As StructureCommandResponse4
+    Public ReadOnly Property ValvePump() As StructureCommandResponse4
         Get
-            Return m_BalvePomp
+            Return m_ValvePump
         End Get
     End Property
 #End Region
@@ -420,8 +420,8 @@ Public MustInherit Class BaseStation : Inherits BaseCommunication
 #End Region
 
 #Region "62: Balve Pomp"
-    Public MustOverride Function BalvePompRead(ByVal cradleChannel As Integer) As Integer
-    Public MustOverride Function BalvePompWrite(ByVal cradleChannel As Integer, ByVal value As Integer) As Integer
+    Public MustOverride Function ValvePumpRead(ByVal cradleChannel As Integer) As Integer
+    Public MustOverride Function ValvePumpWrite(ByVal cradleChannel As Integer, ByVal value As Integer) As Integer
 #End Region
 
 #Region "63: Flow Value Threshold"

@@ -103,10 +103,10 @@ Partial Public Class DeviceGX2003
 
     End Function
 
-    Public Overrides Function BalvePompRead() As Integer
+    Public Overrides Function ValvePumpRead() As Integer
 
         Try
-            m_BalvePomp.Read = 0
+            m_ValvePump.Read = 0
 
             m_CommTimeOut = g_Setting.TimeOutA
 
@@ -121,7 +121,7 @@ Partial Public Class DeviceGX2003
                 Return ret
             End If
             ' A non-digit character makes CInt throw and returns -9. Read stays 0 in that case.
-            m_BalvePomp.Read = CInt(resDat.Substring(10, 1).Trim)
+            m_ValvePump.Read = CInt(resDat.Substring(10, 1).Trim)
 
             Return 0
 
@@ -131,10 +131,10 @@ Partial Public Class DeviceGX2003
 
     End Function
 
-    Public Overrides Function BalvePompWrite(ByVal value As Integer) As Integer
+    Public Overrides Function ValvePumpWrite(ByVal value As Integer) As Integer
 
         Try
-            m_BalvePomp.Write = 0
+            m_ValvePump.Write = 0
 
             m_CommTimeOut = g_Setting.TimeOutA
 
@@ -150,7 +150,7 @@ Partial Public Class DeviceGX2003
                 Return ret
             End If
 
-            m_BalvePomp.Write = CInt(resDat.Substring(10, 1).Trim)
+            m_ValvePump.Write = CInt(resDat.Substring(10, 1).Trim)
 
 
             Return 0

@@ -498,9 +498,9 @@ Public Class Station2003
 
     End Function
 
-    Public Overrides Function BalvePompRead(ByVal cradleChannel As Integer) As Integer
+    Public Overrides Function ValvePumpRead(ByVal cradleChannel As Integer) As Integer
         Try
-            m_BalvePomp.Read = 0
+            m_ValvePump.Read = 0
             m_CommTimeOut = g_Setting.TimeOutA
             Dim ret As Integer
             Dim cmd As String
@@ -515,7 +515,7 @@ Public Class Station2003
             If ret <> 0 Then
                 Return ret
             End If
-            m_BalvePomp.Read = CInt(retstr.Substring(10, 1).Trim)
+            m_ValvePump.Read = CInt(retstr.Substring(10, 1).Trim)
             Return 0
         Catch ex As Exception
             Return -9
@@ -523,9 +523,9 @@ Public Class Station2003
 
     End Function
 
-    Public Overrides Function BalvePompWrite(ByVal cradleChannel As Integer, ByVal value As Integer) As Integer
+    Public Overrides Function ValvePumpWrite(ByVal cradleChannel As Integer, ByVal value As Integer) As Integer
         Try
-            m_BalvePomp.Write = 0
+            m_ValvePump.Write = 0
             m_CommTimeOut = g_Setting.TimeOutA
             Dim ret As Integer
             Dim cmd As String
@@ -540,7 +540,7 @@ Public Class Station2003
             If ret <> 0 Then
                 Return ret
             End If
-            m_BalvePomp.Write = CInt(retstr.Substring(10, 1).Trim)
+            m_ValvePump.Write = CInt(retstr.Substring(10, 1).Trim)
             Return 0
         Catch ex As Exception
             Return -9

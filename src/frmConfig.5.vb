@@ -319,19 +319,19 @@ Partial Public Class frmConfig
 		' Encoding.Default is the system ANSI code page, so the files follow the machine's
 		' regional setting.
 		Dim sw As New StreamWriter(file, System.Text.Encoding.Default)
-		Dim delimita As String = ""
+		Dim delimiter As String = ""
 		''　フィールド名をCSVに書込み
 		For i As Integer = 0 To datReader.FieldCount - 1
-			sw.Write(delimita)
+			sw.Write(delimiter)
 			sw.Write("""" & datReader.GetName(i) & """")
-			delimita  = ","
+			delimiter  = ","
 		Next
 		sw.Write(ControlChars.NewLine)
 		''　レコードをCSVに書込み
 		Do While datReader.Read
-			delimita = ""
+			delimiter = ""
 			For i As Integer = 0 To datReader.FieldCount - 1
-				sw.Write(delimita)
+				sw.Write(delimiter)
 				If datReader.IsDBNull(i) Then
 					' A null is written as an empty quoted field, the same as an empty string.
 					sw.Write("""""")
@@ -347,7 +347,7 @@ Partial Public Class frmConfig
 						End If
 					End If
 				End If
-				delimita = ","
+				delimiter = ","
 			Next
 			sw.Write(ControlChars.NewLine)
 		Loop
@@ -383,7 +383,7 @@ Partial Public Class frmConfig
 		Dim idxCalNo As Integer
 		Dim idxSamplingID As Integer
 		Dim idxEventType As Integer
-		Dim delimita As String
+		Dim delimiter As String
 		Dim sqlstr As String
 		If tblName = "T_CALLOG" Or tblName = "T_TESTLOG" Or tblName = "T_LOG_HEAD" Or tblName = "T_LOG" Or tblName = "T_EVENTLOG" Then
 			Select Case tblName
@@ -448,19 +448,19 @@ Partial Public Class frmConfig
 			If insertFlag = True Then
 				sqlstr = "INSERT INTO " & tblName
 				sqlstr = sqlstr & " ("
-				delimita = ""
+				delimiter = ""
 				For i = 0 To datReader.FieldCount - 1
-					sqlstr = sqlstr & delimita
+					sqlstr = sqlstr & delimiter
 					' Column names are bracketed so reserved words such as USER can be used as
 					' columns.
 					sqlstr = sqlstr & " [" & datReader.GetName(i) & "]"
-					delimita = ","
+					delimiter = ","
 				Next
 				sqlstr = sqlstr & ")"
 				sqlstr = sqlstr & " VALUES ("
-				delimita = ""
+				delimiter = ""
 				For i = 0 To datReader.FieldCount - 1
-					sqlstr = sqlstr & delimita
+					sqlstr = sqlstr & delimiter
 					If datReader.GetName(i) = "ID" Then
 						' The new ID is the old ID's position in idAry plus offsetID; with idAry
 						' {17, 42} and offsetID 100, ID 42 becomes 101. An ID missing from idAry
@@ -469,7 +469,7 @@ Partial Public Class frmConfig
 					Else
 						sqlstr = sqlstr & " " & dstOleDB.Val2SqlStr(datReader.GetValue(i))
 					End If
-					delimita = ","
+					delimiter = ","
 				Next
 				sqlstr = sqlstr & ")"
 				dstOleDB.ExecuteSql(sqlstr)

@@ -86,7 +86,7 @@ Partial Public Class frmDevice
         End If
 
         ' = binds tighter than And, so each test reads Shift And Control And (KeyCode = key).
-        ' P and O call BalvePompWrite for the device's cradle channel with 1 and 0.
+        ' P and O call ValvePumpWrite for the device's cradle channel with 1 and 0.
         If e.Shift And e.Control And e.KeyCode = Keys.T Then
             ret = Dev.DateTimeRead()
 
@@ -102,14 +102,14 @@ Partial Public Class frmDevice
             Next
 
         ElseIf e.Shift And e.Control And e.KeyCode = Keys.P Then
-            ret = g_Stations.ItemFromAddress(1).BalvePompWrite(Dev.CradleChannel, 1)
+            ret = g_Stations.ItemFromAddress(1).ValvePumpWrite(Dev.CradleChannel, 1)
 
             If ret <> 0 Then
                 g_MainForm.WriteLogList(2, g_ClsAppMessage.GetMessage("Message061"))
             End If
 
         ElseIf e.Shift And e.Control And e.KeyCode = Keys.O Then
-            ret = g_Stations.ItemFromAddress(1).BalvePompWrite(Dev.CradleChannel, 0)
+            ret = g_Stations.ItemFromAddress(1).ValvePumpWrite(Dev.CradleChannel, 0)
 
             If ret <> 0 Then
                 g_MainForm.WriteLogList(2, g_ClsAppMessage.GetMessage("Message061"))

@@ -222,7 +222,7 @@ Partial Public Class frmLog
     ''' Prints a section label, a row of column names and a rule line. It advances cnt_r by 3 in
     ''' total.
     ''' </summary>
-    Private Sub prtColumnName(ByVal line As String, ByRef cnt_r As Integer, ByVal TyepStr As String, ByVal ofs As Short, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub prtColumnName(ByVal line As String, ByRef cnt_r As Integer, ByVal TypeStr As String, ByVal ofs As Short, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
         Dim sb As New System.Drawing.SolidBrush(System.Drawing.Color.Black)
         Dim lineheight As Integer
@@ -247,7 +247,7 @@ Partial Public Class frmLog
 
         cnt_r = cnt_r + 1
         Dim y As Integer = e.MarginBounds.Top + (cnt_r * lineheight)
-        e.Graphics.DrawString(TyepStr, fnt, sb, e.MarginBounds.Left, y, headerFormatLeft)
+        e.Graphics.DrawString(TypeStr, fnt, sb, e.MarginBounds.Left, y, headerFormatLeft)
 
         Dim Backfontheight As Single = 0
         Dim i As Integer = 1

@@ -18,7 +18,7 @@ Partial Public Class frmMain
 
         Dim dtmTimeStamp As Date = Now
         Dim message As String
-        Dim sleepNum1 As Integer
+        Dim result As Integer
 
         Try
 
@@ -36,7 +36,7 @@ Partial Public Class frmMain
                     ' This keeps the pattern the device had before the cycle so it can be written
                     ' back after the flammable cylinders. Devices not selected keep intTmp at -1.
                     aDevice.intTmp = aDevice.FlammablePattern.Read
-                    sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.BLINK_ORANGE)
                     aDevice.IsSelected = True
                 Else
                     aDevice.IsSelected = False
@@ -68,14 +68,14 @@ Partial Public Class frmMain
 
             'get gasBitNum
             Dim aSolenoid As StructureSolenoidInfo() = Nothing
-            sleepNum1 = GetSolenoidBitNum(deviceList, aSolenoid, True)
-            If sleepNum1 < 0 Then
-                Select Case sleepNum1
+            result = GetSolenoidBitNum(deviceList, aSolenoid, True)
+            If result < 0 Then
+                Select Case result
                     Case -1
                         For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                             If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
                                 aDevice.Status = BaseDevice.EnumStatus.Standby
-                                sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
+                                result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
                             End If
                         Next
                         message = g_ClsAppMessage.GetMessage("Message048")
@@ -100,7 +100,7 @@ Partial Public Class frmMain
                 If (aDevice.Status = BaseDevice.EnumStatus.Calibration) And _
                             (aDevice.SensorBitNum And calGasBitNum) = 0 Then
                     aDevice.Status = BaseDevice.EnumStatus.Standby
-                    sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
                     message = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message579"), aDevice.SerialNo, "", "")
                     WriteLogList(1, message)
                 End If
@@ -165,8 +165,8 @@ Partial Public Class frmMain
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
                             ' Cradle pumps are closed before any gas flows. A failure stops the
                             ' cycle before any cylinder is opened.
-                            sleepNum1 = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
-                            If sleepNum1 <> 0 Then
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
+                            If result <> 0 Then
                                 message = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message592"), CStr(i - 1), "", "")
                                 WriteLogList(1, message)
                                 message = g_ClsAppMessage.GetMessage("Message092")
@@ -178,8 +178,8 @@ Partial Public Class frmMain
 
                     For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                         If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
-                            sleepNum1 = aDevice.BalvePompWrite(1)
-                            If sleepNum1 <> 0 Then
+                            result = aDevice.ValvePumpWrite(1)
+                            If result <> 0 Then
                                 message = g_ClsAppMessage.GetMessage("Message061")
                                 WriteLogList(1, message)
                                 aDevice.err = -5
@@ -193,20 +193,20 @@ Partial Public Class frmMain
 
                     ' This is the first air purge, with device valves open; the device valves are
                     ' closed again once it finishes.
-                    sleepNum1 = AirCal(0, ValveOpenTime, 0)
-                    If sleepNum1 <> 0 Then
+                    result = AirCal(0, ValveOpenTime, 0)
+                    If result <> 0 Then
                         Err.Raise(vbObjectError + 513)
                     End If
 
                     ' The error log is written after each phase into the same open transaction.
-                    sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
-                    If sleepNum1 <> 0 Then
+                    result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                    If result <> 0 Then
                         Err.Raise(vbObjectError + 513)
                     End If
                     For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                         If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
-                            sleepNum1 = aDevice.BalvePompWrite(0)
-                            If sleepNum1 <> 0 Then
+                            result = aDevice.ValvePumpWrite(0)
+                            If result <> 0 Then
                                 message = g_ClsAppMessage.GetMessage("Message061")
                                 WriteLogList(1, message)
                                 aDevice.err = -5
@@ -216,8 +216,8 @@ Partial Public Class frmMain
                     Next
                     setTmpTime(OleDbCon1)
 
-                    sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
-                    If sleepNum1 <> 0 Then
+                    result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                    If result <> 0 Then
                         Err.Raise(vbObjectError + 513)
                     End If
 
@@ -236,12 +236,12 @@ Partial Public Class frmMain
                             SolenoidSignal("sigSolenoid" & previousSolenoidNo.ToString, OriginalSignal)
 
                             '================close air ==========================
-                            sleepNum1 = AirCal(1, ValveOpenTime, aSolenoid(i - 1).gasBitNum)
-                            If sleepNum1 <> 0 Then
+                            result = AirCal(1, ValveOpenTime, aSolenoid(i - 1).gasBitNum)
+                            If result <> 0 Then
                                 Err.Raise(vbObjectError + 513)
                             End If
-                            sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
-                            If sleepNum1 <> 0 Then
+                            result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                            If result <> 0 Then
                                 Err.Raise(vbObjectError + 513)
                             End If
 
@@ -252,8 +252,8 @@ Partial Public Class frmMain
                                     ' closes valves and restores patterns on exactly the devices
                                     ' that took the last gas.
                                     If aDevice.Status = BaseDevice.EnumStatus.Calibration And (aDevice.SensorBitNum And currentSolenoidBitNum) > 0 Then
-                                        sleepNum1 = aDevice.BalvePompWrite(0)
-                                        If sleepNum1 <> 0 Then
+                                        result = aDevice.ValvePumpWrite(0)
+                                        If result <> 0 Then
                                             message = g_ClsAppMessage.GetMessage("Message061")
                                             WriteLogList(1, message)
                                             aDevice.err = -5
@@ -261,8 +261,8 @@ Partial Public Class frmMain
                                         End If
 
                                         If aDevice.Model = "GX-2003" Then
-                                            sleepNum1 = aDevice.FlammablePatternWrite(aDevice.intTmp)
-                                            If sleepNum1 <> 0 Then
+                                            result = aDevice.FlammablePatternWrite(aDevice.intTmp)
+                                            If result <> 0 Then
                                                 message = g_ClsAppMessage.GetMessage("Message061")
                                                 WriteLogList(1, message)
                                                 aDevice.err = -5
@@ -295,8 +295,8 @@ Partial Public Class frmMain
                         For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                             Try
                                 If aDevice.Status = BaseDevice.EnumStatus.Calibration And (aDevice.SensorBitNum And currentSolenoidBitNum) > 0 Then
-                                    sleepNum1 = aDevice.BalvePompWrite(1)
-                                    If sleepNum1 <> 0 Then
+                                    result = aDevice.ValvePumpWrite(1)
+                                    If result <> 0 Then
                                         message = g_ClsAppMessage.GetMessage("Message061")
                                         WriteLogList(1, message)
                                         aDevice.err = -5
@@ -312,8 +312,8 @@ Partial Public Class frmMain
                                             Else
                                                 pattern = 2
                                             End If
-                                            sleepNum1 = aDevice.FlammablePatternWrite(pattern)
-                                            If sleepNum1 <> 0 Then
+                                            result = aDevice.FlammablePatternWrite(pattern)
+                                            If result <> 0 Then
                                                 message = g_ClsAppMessage.GetMessage("Message061")
                                                 WriteLogList(1, message)
                                                 aDevice.err = -5
@@ -359,8 +359,8 @@ Partial Public Class frmMain
 
 
 
-                        sleepNum1 = g_Stations.ItemFromAddress(1).ElectromagneticValveControlWrite(sqlDeviceBitNum)
-                        If sleepNum1 <> 0 Then
+                        result = g_Stations.ItemFromAddress(1).ElectromagneticValveControlWrite(sqlDeviceBitNum)
+                        If result <> 0 Then
                             message = g_ClsAppMessage.GetMessage("Message061")
                             WriteLogList(1, message)
                             Err.Raise(vbObjectError + 513, Nothing, message)
@@ -379,15 +379,15 @@ Partial Public Class frmMain
 
                     ' AirCal is called with 0 before the first cylinder, 1 between cylinders and 2
                     ' after the last one.
-                    sleepNum1 = AirCal(2, ValveOpenTime, 0)
-                    If sleepNum1 <> 0 Then
+                    result = AirCal(2, ValveOpenTime, 0)
+                    If result <> 0 Then
                         Err.Raise(vbObjectError + 513)
                     End If
 
                     For i As Short = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            sleepNum1 = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
-                            If sleepNum1 <> 0 Then
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
+                            If result <> 0 Then
                                 message = g_ClsAppMessage.GetMessage("Message061")
                                 WriteLogList(1, message)
                                 Err.Raise(vbObjectError + 513)
@@ -398,8 +398,8 @@ Partial Public Class frmMain
 
                     For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                         Try
-                            sleepNum1 = aDevice.BalvePompWrite(0)
-                            If sleepNum1 <> 0 Then
+                            result = aDevice.ValvePumpWrite(0)
+                            If result <> 0 Then
                                 message = g_ClsAppMessage.GetMessage("Message061")
                                 WriteLogList(1, message)
                                 aDevice.err = -5
@@ -413,8 +413,8 @@ Partial Public Class frmMain
                             If aDevice.Status = BaseDevice.EnumStatus.Calibration And (aDevice.SensorBitNum And currentSolenoidBitNum) > 0 Then
 
                                 If aDevice.Model = "GX-2003" Then
-                                    sleepNum1 = aDevice.FlammablePatternWrite(aDevice.intTmp)
-                                    If sleepNum1 <> 0 Then
+                                    result = aDevice.FlammablePatternWrite(aDevice.intTmp)
+                                    If result <> 0 Then
                                         message = g_ClsAppMessage.GetMessage("Message061")
                                         WriteLogList(1, message)
                                         aDevice.err = -5
@@ -439,8 +439,8 @@ Partial Public Class frmMain
 
                         End Try
                     Next
-                    sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
-                    If sleepNum1 <> 0 Then
+                    result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                    If result <> 0 Then
                         Err.Raise(vbObjectError + 513)
                     End If
 
@@ -450,7 +450,7 @@ Partial Public Class frmMain
                     'get cal result
                     getCalResult(dtmTimeStamp, OleDbCon1)
 
-                    sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                    result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
                 Catch ex As Exception
                     If Err.Number <> vbObjectError + 513 Then
                         g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
@@ -468,20 +468,20 @@ Partial Public Class frmMain
                     End If
                     ' This clean-up ignores return codes so that every valve and pump still gets a
                     ' close attempt after an earlier failure.
-                    sleepNum1 = AirCal(2, ValveOpenTime, 0)
+                    result = AirCal(2, ValveOpenTime, 0)
 
                     For i As Short = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            sleepNum1 = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
                         End If
                     Next
                     For Each aDevice As BaseDevice In g_Stations.ItemFromAddress(1).Devices
-                        sleepNum1 = aDevice.BalvePompWrite(0)
+                        result = aDevice.ValvePumpWrite(0)
                         ' Only devices still in Calibration get their pattern restored and their
                         ' lock cleared on the error path.
                         If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
                             If aDevice.Model = "GX-2003" Then
-                                sleepNum1 = aDevice.FlammablePatternWrite(aDevice.intTmp)
+                                result = aDevice.FlammablePatternWrite(aDevice.intTmp)
                             End If
                             'relese cal lock when session end
                             SQL = "UPDATE T_CALLOG SET CAL_DATE_PC = NULL "
@@ -509,10 +509,10 @@ Partial Public Class frmMain
                 If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
                     If aDevice.CalibrationIsFail Then
                         aDevice.Status = BaseDevice.EnumStatus.CalibrationFail
-                        sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.RED)
+                        result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.RED)
                     Else
                         aDevice.Status = BaseDevice.EnumStatus.CalibrationSuccess
-                        sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.GREEN)
+                        result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.GREEN)
                     End If
                     aDevice.AutoPowerOffTime = Now.AddSeconds(g_Setting.WaitingTimeForAutoPowerOff)
                 ElseIf aDevice.Status = BaseDevice.EnumStatus.CalibrationError Then
@@ -536,7 +536,7 @@ Partial Public Class frmMain
                 If aDevice.Status = BaseDevice.EnumStatus.Calibration Then
                     aDevice.Status = BaseDevice.EnumStatus.Standby
                     aDevice.AutoPowerOffTime = Now.AddSeconds(g_Setting.WaitingTimeForAutoPowerOff)
-                    sleepNum1 = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
+                    result = g_Stations.ItemFromAddress(1).CradleLEDWrite(aDevice.CradleChannel, BaseStation.EnumLED.ORANGE)
                 End If
             Next
 
@@ -566,7 +566,7 @@ Partial Public Class frmMain
                 OleDbCon1 = New OleDbCon(g_Setting.DataLocation, "DB_PASSWORD_PLACEHOLDER", 1000, 10)
                 OleDbCon1.BeginTrans()
 
-                sleepNum1 = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
+                result = setProcErrorLog(dtmTimeStamp, BaseDevice.EnumStatus.Calibration, OleDbCon1)
 
                 OleDbCon1.CommitTrans()
                 OleDbCon1.Disconnect()

@@ -168,7 +168,7 @@ Partial Public Class frmMain
                         ' marks a cradle in use. If the string is shorter than CradleCount, Mid
                         ' returns "" and those cradles are skipped.
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
                             If result <> 0 Then
                                 ' The cradle is reported counted from 0.
                                 msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message592"), i - 1, "", "")
@@ -183,7 +183,7 @@ Partial Public Class frmMain
                     Next
                     For Each c In g_Stations.ItemFromAddress(1).Devices
                         If c.Status = BaseDevice.EnumStatus.Bump Then
-                            result = c.BalvePompWrite(1)
+                            result = c.ValvePumpWrite(1)
                             If result <> 0 Then
                                 msg = g_ClsAppMessage.GetMessage("Message061")
                                 Call WriteLogList(1, msg)
@@ -203,7 +203,7 @@ Partial Public Class frmMain
 
                     For Each c In g_Stations.ItemFromAddress(1).Devices
                         If c.Status = BaseDevice.EnumStatus.Bump Then
-                            result = c.BalvePompWrite(0)
+                            result = c.ValvePumpWrite(0)
                             If result <> 0 Then
                                 msg = g_ClsAppMessage.GetMessage("Message061")
                                 Call WriteLogList(1, msg)
@@ -231,7 +231,7 @@ Partial Public Class frmMain
                                 ' leaves the per-device loop.
                                 Try
                                     If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And curFlow) > 0 Then
-                                        result = c.BalvePompWrite(0)
+                                        result = c.ValvePumpWrite(0)
                                         If result <> 0 Then
                                             msg = g_ClsAppMessage.GetMessage("Message061")
                                             Call WriteLogList(1, msg)
@@ -270,7 +270,7 @@ Partial Public Class frmMain
                         For Each c In g_Stations.ItemFromAddress(1).Devices
                             Try
                                 If c.Status = BaseDevice.EnumStatus.Bump And (c.SensorBitNum And curFlow) > 0 Then
-                                    result = c.BalvePompWrite(1)
+                                    result = c.ValvePumpWrite(1)
                                     If result <> 0 Then
                                         msg = g_ClsAppMessage.GetMessage("Message061")
                                         Call WriteLogList(1, msg)
@@ -725,7 +725,7 @@ noissue:
                     If result <> 0 Then Err.Raise(vbObjectError + 513)
                     For i = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
                             If result <> 0 Then
                                 msg = g_ClsAppMessage.GetMessage("Message061")
                                 Call WriteLogList(1, msg)
@@ -738,7 +738,7 @@ noissue:
                     ' ended.
                     For Each c In g_Stations.ItemFromAddress(1).Devices
                         Try
-                            result = c.BalvePompWrite(0)
+                            result = c.ValvePumpWrite(0)
                             If result <> 0 Then
                                 msg = g_ClsAppMessage.GetMessage("Message061")
                                 Call WriteLogList(1, msg)
@@ -784,11 +784,11 @@ noissue:
                     result = AirCal(2, CalTimeLength, 0)
                     For i = 1 To g_Stations.ItemFromAddress(1).CradleCount
                         If Mid(g_Setting.AssignedCradles, i, 1) = "1" Then
-                            result = g_Stations.ItemFromAddress(1).BalvePompWrite(i, 0)
+                            result = g_Stations.ItemFromAddress(1).ValvePumpWrite(i, 0)
                         End If
                     Next
                     For Each c In g_Stations.ItemFromAddress(1).Devices
-                        result = c.BalvePompWrite(0)
+                        result = c.ValvePumpWrite(0)
                         If c.Status = BaseDevice.EnumStatus.Bump Then
                             If c.Model = "GX-2003" Then result = c.FlammablePatternWrite(c.intTmp)
                         End If

@@ -212,7 +212,7 @@ Partial Public Class frmMain
                                     End If
                                     CommandEnable(-1)                     ' Enanble Command
                                     Status = EnumStatus.DOWNLOAD
-                                    intLastError = PreInserDevicetLog(objTmpGX)
+                                    intLastError = PreInsertDeviceLog(objTmpGX)
                                     g_Stations.ItemFromAddress(1).CradleStatus(intCradle - 1) = BaseStation.EnumStatus.STS_NORMAL
                                     g_Stations.ItemFromAddress(1).CradleErrorCount(intCradle - 1) = 0
                                     RefreshDeviceList() ' 1.0.1 Message Report
@@ -270,7 +270,7 @@ Partial Public Class frmMain
                                     End If
                                     CommandEnable(-1)                 ' Enanble Command
                                     Status = EnumStatus.DOWNLOAD
-                                    intLastError = PreInserDevicetLog(objTmpGX)
+                                    intLastError = PreInsertDeviceLog(objTmpGX)
                                     RefreshDeviceList() ' 1.0.2
                                     strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message068"), strSerial, intCradle - 1, "")
                                     WriteLogList(1, strMessage) ' 0.4.3 Insert Device Log Label 1
@@ -295,7 +295,7 @@ Partial Public Class frmMain
                                             ' as 05:10.
                                             elapsedtime = datetimenow.Subtract(objTmpObj.datetimeTmp)
                                             g_AppLog.WriteLine(AppLog.EnumLogMode.DEBUG, "Download GX->DM (" & objTmpObj.SerialNo & ") " & Format(elapsedtime.Minutes, "00") & ":" & Format(elapsedtime.Seconds, "00"))
-                                            intLastError = objTmpObj.BalvePompWrite(False)
+                                            intLastError = objTmpObj.ValvePumpWrite(False)
                                             If intLastError <> 0 Then
                                                 strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), intCradle - 1, "", "")
                                                 Err.Raise(vbObjectError + 513, , strMessage)
@@ -431,7 +431,7 @@ Partial Public Class frmMain
                                     RefreshDeviceList() ' 1.0.2
                                     strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message069"), strCurDevice, intCradle - 1, "")
                                     WriteLogList(1, strMessage) ' 0.4.3 Insert Device Log Label 1
-                                    intLastError = g_Stations.ItemFromAddress(1).BalvePompWrite(intCradle, False)
+                                    intLastError = g_Stations.ItemFromAddress(1).ValvePumpWrite(intCradle, False)
                                     If intLastError <> 0 Then
                                         strMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), intCradle - 1, "", "")
                                         Err.Raise(vbObjectError + 513, , strMessage)

@@ -83,7 +83,7 @@ Partial Public Class frmMain
 	End Sub
 	
 	
-	Private Function PreInserDevicetLog(ByVal dev As BaseDevice) As Integer
+	Private Function PreInsertDeviceLog(ByVal dev As BaseDevice) As Integer
 		Dim dbCon As OleDbCon = Nothing
 		Dim strSQL As String
 		Dim msg As String
@@ -144,7 +144,7 @@ Partial Public Class frmMain
             msg = g_ClsAppMessage.GetMessage("Message000")
             WriteLogList(1, msg)
             ' -10 tells the caller the insert failed.
-            PreInserDevicetLog = -10
+            PreInsertDeviceLog = -10
         End Try
 	End Function
 End Class

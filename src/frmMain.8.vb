@@ -408,7 +408,7 @@ Continue_For:
                                         WriteLogList(AppLog.EnumLogMode.RELEASE, buf)
                                         ' A failure switching off this channel's valve and pump
                                         ' ends the job the same way as a failed connection read.
-                                        ErrNo = g_Stations.ItemFromAddress(1).BalvePompWrite(Ch, 0)
+                                        ErrNo = g_Stations.ItemFromAddress(1).ValvePumpWrite(Ch, 0)
                                         If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch - 1), "", "")
                                             Err.Raise(-2147220991, , buf)

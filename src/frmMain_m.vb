@@ -214,7 +214,7 @@ Partial Public Class frmMain
                             index = g_Stations.ItemFromAddress(1).Devices.GetIndexByCradleChannel(cd.CradleChannel)
 
                             'バルブを必ず閉じる
-                            nCradleAddress = g_Stations.ItemFromAddress(1).BalvePompWrite(cd.CradleChannel, 0)
+                            nCradleAddress = g_Stations.ItemFromAddress(1).ValvePumpWrite(cd.CradleChannel, 0)
                             ' A nonzero result from the valve write is logged with its own
                             ' message; Message094 is logged for this channel either way.
                             If nCradleAddress <> 0 Then

@@ -47,7 +47,7 @@ Public Class frmStatus
         Dim UnitNo As String
         Dim UserID As String
         Dim Unit As String
-        Dim strResuilt As String
+        Dim strResult As String
         Dim strUnit As String
         Dim lvwUpdating As ListView = Nothing
 
@@ -101,8 +101,8 @@ Public Class frmStatus
                     ' holds a result code instead of a sensor name. Any code not listed here is
                     ' shown as SYSTEM ERROR.
                     If g_ClsStringHandler.DBNull2NullStr(Unit) = "" Then
-                        strResuilt = Result
-                        Select Case strResuilt
+                        strResult = Result
+                        Select Case strResult
                             Case CStr(General.EnumResult.INSUFFICIENT_FLOW)
                                 strUnit = "INSUFFICIENT FLOW"
                             Case CStr(General.EnumResult.COMMUNICATION_ERROR)
@@ -235,8 +235,8 @@ Public Class frmStatus
                     TestDate = CType(dR.GetValue(6), DateTime)
 
                     If g_ClsStringHandler.DBNull2NullStr(Unit) = "" Then
-                        strResuilt = Result
-                        Select Case strResuilt
+                        strResult = Result
+                        Select Case strResult
                             Case CStr(General.EnumResult.INSUFFICIENT_FLOW)
                                 strUnit = "INSUFFICIENT FLOW"
                             Case CStr(General.EnumResult.COMMUNICATION_ERROR)

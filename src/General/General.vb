@@ -874,7 +874,7 @@ Public Class Graph
         Dim dataX As Single, dataY As Single
         Dim idx1, idx2 As Integer
         Dim pen As Pen
-        Dim diaplayX As Integer
+        Dim displayX As Integer
         Dim lbl As Label
         Dim dcounter, lidx As Integer
 
@@ -948,15 +948,15 @@ Public Class Graph
 
             If m_DataX(lidx) >= minX Then
                 If dcounter Mod intervalX = 0 Then
-                    diaplayX = CInt(m_DataX(lidx) * dataX)
+                    displayX = CInt(m_DataX(lidx) * dataX)
                     ' - 畫刻度
-                    m_Graphics.DrawLine(pen, diaplayX, minY * dataY, diaplayX, minY * dataY + 4)
+                    m_Graphics.DrawLine(pen, displayX, minY * dataY, displayX, minY * dataY + 4)
                     ' - 畫橫線
-                    m_Graphics.DrawLine(m_Pen, diaplayX, minY * dataY, diaplayX, maxY * dataY)
+                    m_Graphics.DrawLine(m_Pen, displayX, minY * dataY, displayX, maxY * dataY)
                     ' Every label is centred using the first label's width.
-                    diaplayX = CInt(diaplayX - lbl.PreferredWidth / 2)
+                    displayX = CInt(displayX - lbl.PreferredWidth / 2)
                     ' - 畫刻度值
-                    m_Graphics.DrawString(m_DataXLabel(lidx), m_Font, m_Brush, diaplayX, minY * dataY + 5)
+                    m_Graphics.DrawString(m_DataXLabel(lidx), m_Font, m_Brush, displayX, minY * dataY + 5)
                 End If
             End If
 

@@ -166,9 +166,9 @@ Public Class GasTests
         Dim station As BaseStation = g_Stations.ItemFromAddress(1)
         Host.Ui(Sub()
                     station.ElectromagneticValveControlWrite("010000")
-                    station.BalvePompWrite(2, 1)
+                    station.ValvePumpWrite(2, 1)
                     dev.NowDensityValueRead()
-                    station.BalvePompWrite(2, 0)
+                    station.ValvePumpWrite(2, 0)
                 End Sub)
         Assert.Equal(50.0F, dev.NowDensityValue.Read.SensorValue(2))
     End Sub
