@@ -67,7 +67,7 @@ Partial Public Class frmMain
                                         tempStr = g_ClsAppMessage.GetMessage("Message061")
                                         WriteLogList(1, tempStr)
                                         device.err = -5
-                                        Err.Raise(-2147220991,  , tempStr)
+                                        Err.Raise(vbObjectError + 513,  , tempStr)
                                     End If
 
                                     If device.MiniFlow > device.ADValue.Read.Ch7 Or device.MaxFlow < device.ADValue.Read.Ch7 Then
@@ -80,7 +80,7 @@ Partial Public Class frmMain
                                             tempStr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message050"), device.SerialNo, "", "")
                                             WriteLogList(1, tempStr)
                                             device.err = -4
-                                            Err.Raise(-2147220991,  , tempStr)
+                                            Err.Raise(vbObjectError + 513,  , tempStr)
                                         End If
                                     End If
                                     Thread.Sleep(100)
@@ -89,7 +89,7 @@ Partial Public Class frmMain
                         End If
                     Catch exp As ThreadAbortException
                     Catch ex As Exception
-                        If Err.Number <> -2147220991 Then device.err = -9 : device.ErrDescription = "5642:AirCal() " & ex.Message
+                        If Err.Number <> vbObjectError + 513 Then device.err = -9 : device.ErrDescription = "5642:AirCal() " & ex.Message
                     End Try
                 Next
             Else
@@ -118,7 +118,7 @@ Partial Public Class frmMain
                                 tempStr = g_ClsAppMessage.GetMessage("Message061")
                                 WriteLogList(1, tempStr)
                                 device.err = -5
-                                Err.Raise(-2147220991,  , tempStr)
+                                Err.Raise(vbObjectError + 513,  , tempStr)
 
                             End If
                             device.booleanTmp = True
@@ -127,7 +127,7 @@ Partial Public Class frmMain
                     End If
                 Catch exp As ThreadAbortException
                 Catch ex As Exception
-                    If Err.Number <> -2147220991 Then device.err = -9 : device.ErrDescription = "5684:AirCal() " & ex.Message
+                    If Err.Number <> vbObjectError + 513 Then device.err = -9 : device.ErrDescription = "5684:AirCal() " & ex.Message
                 End Try
             Next
             Dim counter As Integer = 0
@@ -142,7 +142,7 @@ Partial Public Class frmMain
                                     tempStr = g_ClsAppMessage.GetMessage("Message061")
                                     WriteLogList(1, tempStr)
                                     device.err = -5
-                                    Err.Raise(-2147220991,  , tempStr)
+                                    Err.Raise(vbObjectError + 513,  , tempStr)
                                 End If
 
                                 For sensorNo = 1 To device.SensorCount
@@ -152,7 +152,7 @@ Partial Public Class frmMain
                                             tempStr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message581"), device.SerialNo, "", "")
                                             WriteLogList(1, tempStr)
                                             device.err = -6
-                                            Err.Raise(-2147220991,  , tempStr)
+                                            Err.Raise(vbObjectError + 513,  , tempStr)
                                         End If
                                     End If
                                 Next
@@ -164,7 +164,7 @@ Partial Public Class frmMain
                                     tempStr = g_ClsAppMessage.GetMessage("Message061")
                                     WriteLogList(1, tempStr)
                                     device.err = -6
-                                    Err.Raise(-2147220991,  , tempStr)
+                                    Err.Raise(vbObjectError + 513,  , tempStr)
                                 End If
                                 counter += 1
                                 System.Threading.Thread.Sleep(1000)
@@ -173,7 +173,7 @@ Partial Public Class frmMain
                     Catch ae As ThreadAbortException
                         'Bug: sensorStatus時發生thread abort
                     Catch ex As Exception
-                        If Err.Number <> -2147220991 Then device.err = -9 : device.ErrDescription = "5743:AirCal() " & ex.Message
+                        If Err.Number <> vbObjectError + 513 Then device.err = -9 : device.ErrDescription = "5743:AirCal() " & ex.Message
                         numOfCradle -= 1
                     End Try
                 Next

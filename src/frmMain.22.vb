@@ -366,7 +366,7 @@ Partial Public Class frmMain
                 BeginInvoke(New DelegateStr(AddressOf WriteLogList_), New Object() {writeStr})
 
                 ' Write Windows Driver Error
-                If g_LoadTestInterval > 0 And Err.Number <> 0 And Err.Number <> -2147220991 Then
+                If g_LoadTestInterval > 0 And Err.Number <> 0 And Err.Number <> vbObjectError + 513 Then
                     errStr = Err.Description & ":" & Err.Erl
                     Err.Clear()
                     writeStr = "".PadRight(str.Length) & " " & "".PadRight((logMode - 1) * 2) & errStr

@@ -387,7 +387,7 @@ Continue_For:
                                         ' The catch below takes only thread aborts, so this error
                                         ' leaves doDischarge and ends the whole discharge job
                                         ' through the general handler in ExecDischarge.
-                                        Err.Raise(-2147220991, , buf)
+                                        Err.Raise(vbObjectError + 513, , buf)
                                     End If
                                     Dim ConfirmReadStr As String = g_Stations.ItemFromAddress(1).DeviceConnectionConfirm.Read
                                     ' "NOTUSED" from the connection check is treated as an empty
@@ -411,7 +411,7 @@ Continue_For:
                                         ErrNo = g_Stations.ItemFromAddress(1).ValvePumpWrite(Ch, 0)
                                         If ErrNo <> BaseCommunication.EnumErrorCode.ERROR_SUCCESS Then
                                             buf = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Ch - 1), "", "")
-                                            Err.Raise(-2147220991, , buf)
+                                            Err.Raise(vbObjectError + 513, , buf)
                                         End If
                                         Dev.Status = BaseDevice.EnumStatus.Standby
                                         Call RefreshDeviceListStatus()
