@@ -171,6 +171,14 @@ Public Class GasTests
                     station.ValvePumpWrite(2, 0)
                 End Sub)
         Assert.Equal(50.0F, dev.NowDensityValue.Read.SensorValue(2))
+        ' Once the results are seen, a second run in which the GX-2009 does not answer as its pump
+        ' is turned on: the run stops, and both end in error.
+        Host.Ui(Sub() result.btnOK.PerformClick())
+        StationSim.Noise = Function(text, isReply) If(Not isReply AndAlso text.Substring(3, 8) = "02BP,W,1", Nothing, text)
+        Run(g_MainForm.btnCalibration, "A0300001", "B0900001")
+        Results()
+        StationSim.Noise = Nothing
+        Assert.Equal({BaseDevice.EnumStatus.CalibrationError, BaseDevice.EnumStatus.CalibrationError}, Statuses())
     End Sub
 
     Public Shared Sub Bump()
