@@ -78,7 +78,10 @@ Public Module Host
         m_Main.IsBackground = True
         m_Main.Start()
         WaitUntil(Function() g_MainForm IsNot Nothing AndAlso g_MainForm.IsHandleCreated AndAlso g_MainForm.Visible, 60)
-        ' The window thread takes this only once its Load handler (which starts polling) is done.
+        ' Its Load handler ends by starting the polling thread; a call on the window thread can run
+        ' before that.
+        Dim polling As FieldInfo = GetType(frmMain).GetField("m_PollingThread", BindingFlags.NonPublic Or BindingFlags.Instance)
+        WaitUntil(Function() polling.GetValue(g_MainForm) IsNot Nothing, 60)
         Ui(Sub() g_MainForm.Update())
     End Sub
 
