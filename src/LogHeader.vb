@@ -66,6 +66,7 @@ Public Class LogHeader
             Dim Val As Single
 
             lvwSensor.BeginUpdate()
+            dbCon = New OleDbCon(g_SysDataLocation, "<db-password>", 1000, 10)
             For cnt = 0 To CShort(lvwSensor.Items.Count - 1)
                 item = lvwSensor.Items(cnt)
                 rangeNow = item.Text
@@ -74,8 +75,6 @@ Public Class LogHeader
                 ' call throws.
                 gas_Symbol = Mid(rangeNow, 1, InStr(rangeNow, "(") - 1)
                 unit = Mid(rangeNow, InStr(rangeNow, "("))
-                If (Not dbCon Is Nothing) Then dbCon.Disconnect()
-                dbCon = New OleDbCon(g_SysDataLocation, "<db-password>", 1000, 10)
                 ' Single quotes are doubled so a symbol that contains one stays inside the SQL
                 ' literal.
                 sql = "SELECT DISTINCT SYMBOL, LEL FROM M_GAS WHERE LEL > 0 AND SYMBOL ='" & gas_Symbol.Replace("'", "''") & "'"

@@ -340,7 +340,6 @@ Partial Public Class frmMain
             ' memory stream. Characters outside that code page are replaced.
             Using sw As New StreamWriter(fs, System.Text.Encoding.Default)
                 sw.Write(datas)
-                sw.Close()
             End Using
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)

@@ -49,7 +49,6 @@ Public Class frmStatus
         Dim Unit As String
         Dim strResult As String
         Dim strUnit As String
-        Dim lvwUpdating As ListView = Nothing
 
         Try
             ClsODBC = New CalibrationStation.General.OleDbCon(g_Setting.DataLocation, "DB_PASSWORD_PLACEHOLDER", 1000, 10)
@@ -57,7 +56,6 @@ Public Class frmStatus
                 'JUDGE <> 1 인것만 조회한다.
                 Me.pnlBump.Visible = True
                 Me.lvwBump.BeginUpdate()
-                lvwUpdating = Me.lvwBump
                 SQL = "SELECT"
                 SQL &= " D.CRADLE, T.SERIAL_NO, D.USER, S.SENSOR, S.UNIT, T.JUDGE, T.TEST_DATE"
                 SQL &= " FROM T_TESTLOG AS T, Q_SENSOR_L AS S, T_DEVICE AS D"
@@ -160,7 +158,6 @@ Public Class frmStatus
                 Loop
                 dR.Close()
                 Me.lvwBump.EndUpdate()
-                lvwUpdating = Nothing
                 For i As Short = 0 To Me.lvwBump.Columns.Count - 1
                     ' A width of -2 sizes each column to fit both its header and its contents.
                     Me.lvwBump.Columns(i).Width = -2
@@ -199,7 +196,6 @@ Public Class frmStatus
                 'JUDGE <> 1 인것만 조회한다.
                 Me.pnlCal.Visible = True
                 Me.lvwCal.BeginUpdate()
-                lvwUpdating = Me.lvwCal
                 SQL = "SELECT"
                 SQL &= " D.CRADLE, C.SERIAL_NO, D.USER, S.SENSOR, S.UNIT, C.JUDGE, C.CAL_DATE_PC"
                 SQL &= " FROM T_CALLOG AS C, Q_SENSOR_L AS S, T_DEVICE AS D"
@@ -280,7 +276,6 @@ Public Class frmStatus
                 Loop
                 dR.Close()
                 Me.lvwCal.EndUpdate()
-                lvwUpdating = Nothing
                 For i As Short = 0 To Me.lvwCal.Columns.Count - 1
                     Me.lvwCal.Columns(i).Width = -2
                 Next
@@ -314,7 +309,9 @@ Public Class frmStatus
             End If
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
-            If Not lvwUpdating Is Nothing Then lvwUpdating.EndUpdate()
+            ' EndUpdate on a list that is not being updated does nothing.
+            Me.lvwBump.EndUpdate()
+            Me.lvwCal.EndUpdate()
         Finally
             ' Runs whether or not the query failed, so the connection is always released.
             If Not ClsODBC Is Nothing Then ClsODBC.Disconnect()

@@ -133,13 +133,12 @@ Partial Public Class frmTrend
                 AddHandler The_PDCList.PrintPage, AddressOf pdcList_Print
                 'Print 실행
                 Try
-                    ' A Win32Exception from Print is written to debug output and reported to the
-                    ' user.
+                    ' A Win32Exception from Print is written to debug output and passed on to the
+                    ' error message below.
                     The_PDCList.Print()
                 Catch ex As System.ComponentModel.Win32Exception
                     Debug.WriteLine(ex.ErrorCode)
-                    The_Message = g_ClsAppMessage.GetMessage("Message000")
-                    MessageBox.Show(The_Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Throw
                 End Try
             Else
                 '출력할 그림 설정
@@ -163,6 +162,7 @@ Partial Public Class frmTrend
                     The_PDCGraph.Print()
                 Catch ex As System.ComponentModel.Win32Exception
                     Debug.WriteLine(ex.ErrorCode)
+                    Throw
                 End Try
             End If
 

@@ -54,7 +54,6 @@ Partial Public Class frmTrend
             m_Graph.Height = CInt(sender.DefaultPageSettings.PaperSize.Height - (sender.DefaultPageSettings.Margins.Top + sender.DefaultPageSettings.Margins.Bottom))
             m_Graph.Width = CInt(sender.DefaultPageSettings.PaperSize.Width - (sender.DefaultPageSettings.Margins.Left + sender.DefaultPageSettings.Margins.Right))
 
-            lblPrint = m_Graph.MarginTop
             m_Graph.MarginTop = 500
 #If STUBS Then
             ' Mono prints text at coordinates taken as points (see Other.PrintInPoints), and the
@@ -103,7 +102,6 @@ Partial Public Class frmTrend
             numOfLine += 4
 
             DrawReportHeader(numOfLine, e)
-            m_Graph.MarginTop = lblPrint
 
             brushBlack.Dispose()
             fontHeader1.Dispose()
