@@ -366,11 +366,14 @@ Public Class ConfigTests
         Return cfg
     End Function
 
-    ''' <summary>Clicks OK or Cancel (message boxes answered by Host) and waits for the window to close.</summary>
+    ''' <summary>
+    ''' Clicks OK or Cancel (message boxes answered by Host) and waits until btnConfig's handler has
+    ''' disposed of the window: until then it is one of the main window's owned forms.
+    ''' </summary>
     Private Shared Sub Close(ByVal cfg As frmConfig, ByVal button As String)
         Dim target As Button = If(button = "OK", cfg.btnOK, cfg.btnCancel)
         g_MainForm.BeginInvoke(New MethodInvoker(Sub() target.PerformClick()))
-        Host.WaitUntil(Function() Host.Ui(Function() Not Application.OpenForms.OfType(Of frmConfig)().Any()), 30)
+        Host.WaitUntil(Function() Host.Ui(Function() cfg.IsDisposed), 30)
     End Sub
 
     ''' <summary>A single value of the system database, as text.</summary>

@@ -52,7 +52,12 @@ Public Module Host
         info.WorkingDirectory = Folder
         Using child As Process = Process.Start(info)
             Dim output As Threading.Tasks.Task(Of String) = child.StandardOutput.ReadToEndAsync()
-            If Not child.WaitForExit(300000) Then child.Kill()
+            If Not child.WaitForExit(300000) Then
+                ' Mono writes the stacks of all threads to standard output on SIGQUIT.
+                Shell("kill -QUIT " & child.Id)
+                child.WaitForExit(5000)
+                child.Kill()
+            End If
             child.WaitForExit()
             Assert.True(child.ExitCode = 0, output.Result)
         End Using
