@@ -195,20 +195,25 @@ Public Module Host
     Private Sub AnswerDialogs()
         Do Until m_Stop
             Threading.Thread.Sleep(300)
-            Dim forms As New List(Of Form)
-            SyncLock Messages
-                For Each f As Form In Application.OpenForms
-                    forms.Add(f)
+            ' A form can open or close while the list is read or the form answered; the next pass
+            ' sees it again. An exception left to end this thread would end the process.
+            Try
+                Dim forms As New List(Of Form)
+                SyncLock Messages
+                    For Each f As Form In Application.OpenForms
+                        forms.Add(f)
+                    Next
+                End SyncLock
+                For Each f As Form In forms
+                    Dim kind As String = f.GetType().Name
+                    If kind = "MessageBoxForm" Then
+                        f.Invoke(Sub() AnswerMessage(f))
+                    ElseIf kind = "DialogForm" Then
+                        f.Invoke(Sub() AnswerFile(f))
+                    End If
                 Next
-            End SyncLock
-            For Each f As Form In forms
-                Dim kind As String = f.GetType().Name
-                If kind = "MessageBoxForm" Then
-                    f.Invoke(Sub() AnswerMessage(f))
-                ElseIf kind = "DialogForm" Then
-                    f.Invoke(Sub() AnswerFile(f))
-                End If
-            Next
+            Catch ex As Exception
+            End Try
         Loop
     End Sub
 
