@@ -133,13 +133,11 @@ Partial Public Class DeviceGX2003
             If RetCode = EnumErrorCode.ERROR_SUCCESS Then
                 If retStr.Length < 10 Then
                     RetCode = EnumErrorCode.ERROR_HEADER
-                End If
-                If retStr.Substring(0, 1) <> STX Then
+                ElseIf retStr.Substring(0, 1) <> STX Then
                     RetCode = EnumErrorCode.ERROR_HEADER
-                End If
                 ' The echoed header is compared with the last frame sent; after the C path, that
                 ' is the C frame.
-                If retStr.Substring(0, 10) <> CmdStr.Substring(0, 10) Then
+                ElseIf retStr.Substring(0, 10) <> CmdStr.Substring(0, 10) Then
                     RetCode = EnumErrorCode.ERROR_HEADER
                 End If
             End If
@@ -718,13 +716,14 @@ Partial Public Class DeviceGX2003
             m_CommTimeOut = g_Setting.TimeOutA
             cmd = "UG"
             subCmd = WorkIndicator_Write
-            data = g_ClsStringHandler.Bool2OneZero(Sensor1)
-            data &= g_ClsStringHandler.Bool2OneZero(Sensor2)
+            data = g_ClsStringHandler.Bool2OneZero(Sensor4)
             data &= g_ClsStringHandler.Bool2OneZero(Sensor3)
-            data &= g_ClsStringHandler.Bool2OneZero(Sensor4)
+            data &= g_ClsStringHandler.Bool2OneZero(Sensor2)
+            data &= g_ClsStringHandler.Bool2OneZero(Sensor1)
 
-            ' Sensor5 is not sent. The four flags form a binary number that is written as a letter
-            ' counted from "A", where value 1 is "A".
+            ' Sensor5 is not sent. The four flags form a binary number, sensor 1 in its lowest bit
+            ' as GasCombinationRead reads it, that is written as a letter counted from "A", where
+            ' value 1 is "A".
             data = Chr(g_ClsOther.Bin2Dec(data) - 1 + 65)
             retStr = ""
 
@@ -751,9 +750,9 @@ Partial Public Class DeviceGX2003
             tmpStr = g_ClsOther.Dec2Bin(Value).PadLeft(4, "0")
             For Index = 1 To SensorCount
                 If Index = 5 Then
-                    m_GasCombination.Read.Sensor(Index - 1) = g_ClsStringHandler.OneZero2Bool(tmpStr.Substring(tmpStr.Length - 1, 1))
+                    m_GasCombination.Write.Sensor(Index - 1) = g_ClsStringHandler.OneZero2Bool(tmpStr.Substring(tmpStr.Length - 1, 1))
                 Else
-                    m_GasCombination.Read.Sensor(Index - 1) = g_ClsStringHandler.OneZero2Bool(tmpStr.Substring(tmpStr.Length - Index, 1))
+                    m_GasCombination.Write.Sensor(Index - 1) = g_ClsStringHandler.OneZero2Bool(tmpStr.Substring(tmpStr.Length - Index, 1))
                 End If
             Next
             Return EnumErrorCode.ERROR_SUCCESS

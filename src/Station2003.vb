@@ -92,13 +92,11 @@ Public Class Station2003
             If ret = 0 Then
                 If retStr.Length < 10 Then
                     ret = -4
-                End If
-                If retStr.Substring(0, 1) <> ChrW(2) Then
+                ElseIf retStr.Substring(0, 1) <> ChrW(2) Then
                     ret = -4
-                End If
                 ' The reply must echo the first 10 characters: address, channel, command and
                 ' subcommand. Otherwise it is treated as a header error and sent again.
-                If retStr.Substring(0, 10) <> cmdStr.Substring(0, 10) Then
+                ElseIf retStr.Substring(0, 10) <> cmdStr.Substring(0, 10) Then
                     ret = -4
                 End If
             End If

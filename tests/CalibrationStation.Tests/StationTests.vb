@@ -1,7 +1,8 @@
 ' Reply checks and error paths of the program's serial exchanges (Station2003, DeviceGX2003 and
 ' DeviceGX2009 frames) against the stand-in station of stubs/Station: a bad checksum (NAK, then the
-' same frame again), a wrong header, a bad reply checksum, SUB for busy, the C poll after a write
-' timed out, a timeout, and a detector taken out in the middle of a download.
+' same frame again), a wrong header, a bad reply checksum, a reply cut short, the gas combination
+' written and read back, SUB for busy, the C poll after a write timed out, a timeout, and a detector
+' taken out in the middle of a download.
 ' (Written by the stand-in's author; each group runs in a child process through Host.Run, with the
 ' program's globals set as Sub Main sets them, short timeouts and no polling thread.)
 Public Class StationTests
@@ -91,6 +92,11 @@ Public Class StationTests
         Assert.Equal(0, dev.SerialNumberRead())
         Assert.Equal("T0000002", dev.SerialNumber.Read)
         Assert.Equal(2, m_Sent.Count)
+        ' The gas combination written (sensor 1 alone) is the one read back.
+        Assert.Equal(0, dev.GasCombinationWrite(True, False, False, False, False))
+        Assert.Equal({True, False, False, False}, dev.GasCombination.Write.Sensor.Take(4).ToArray())
+        Assert.Equal(0, dev.GasCombinationRead())
+        Assert.Equal({True, False, False, False}, dev.GasCombination.Read.Sensor.Take(4).ToArray())
 
         ' The station's own frames: a wrong header on every try gives -4 after MaxRetry tries ...
         Line("RC,R", Function(t, isReply, n) If(isReply, t.Substring(0, 3) & "09" & t.Substring(5), t))
@@ -101,7 +107,10 @@ Public Class StationTests
         Line("RK,W", Function(t, isReply, n) If(isReply And n = 1, BadSum(t), t))
         Assert.Equal(0, Station.CradleLEDWrite(4, BaseStation.EnumLED.GREEN))
         Assert.Equal(2, m_Sent.Count)
+        ' So is a reply cut short.
+        Line("RK,R", Function(t, isReply, n) If(isReply And n = 1, Left(t, 5) & Right(t, 1), t))
         Assert.Equal(0, Station.CradleLEDRead(4))
+        Assert.Equal(2, m_Sent.Count)
         Assert.Equal(CShort(BaseStation.EnumLED.GREEN), Station.CradleLED(4).Read)
     End Sub
 
