@@ -178,8 +178,8 @@ Partial Public Class frmConfig
             ret = osql.SelectSqlScalar(sql)
 
             ' A database with no M_SENSOR rows is rejected the same way as one that cannot be
-            ' opened. Either way the box falls back to g_Setting.DataLocation, and DataLocation is
-            ' left unchanged.
+            ' opened. Either way the box and DataLocation fall back to g_Setting.DataLocation, as
+            ' Browse has already set DataLocation.
             If ret = 0 Then
                 Err.Raise(vbObjectError + 513, , errMsg)
             End If
@@ -188,6 +188,7 @@ Partial Public Class frmConfig
 
         Catch ex As Exception
             txtLocation.Text = g_Setting.DataLocation
+            m_SettingForInput.DataLocation = g_Setting.DataLocation
             MessageBox.Show(errMsg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If osql IsNot Nothing Then
@@ -544,7 +545,7 @@ Partial Public Class frmConfig
 
                 'トレンド情報のインポート
 
-                If osqlPrimary.chkTable("FOLDER", "T_LOG_HEAD") = 1 Then
+                If osqlPrimary.chkTable("FOLDER", "T_LOG_HEAD") = 1 And osqlMDB.chkTable("FOLDER", "T_LOG_HEAD") = 1 Then
 
                     Dim dataFolder As String
                     Dim trendFolder As String

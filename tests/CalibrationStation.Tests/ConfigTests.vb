@@ -235,6 +235,13 @@ Public Class ConfigTests
                 End Sub)
         Assert.Equal(g_ClsAppMessage.GetMessage("Message090"), Host.Messages.Single())
         Assert.Equal(g_Setting.DataLocation, Host.Ui(Function() cfg.txtLocation.Text))
+        ' Chosen with Browse, it is refused the same way.
+        Host.FileName = bad
+        Host.Ui(Sub()
+                    cfg.btnRef.PerformClick()
+                    Host.Raise(cfg.txtLocation, "OnValidated", EventArgs.Empty)
+                End Sub)
+        Assert.Equal(g_Setting.DataLocation, Host.Ui(Function() cfg.txtLocation.Text))
         Close(cfg, "OK")
         Assert.NotEqual(bad, New General.IniFile().ReadValueFromIniFile("DatabaseLocation", "DataLocation", "", g_Setting.IniFileName))
     End Sub
@@ -258,6 +265,19 @@ Public Class ConfigTests
         Assert.Equal("IMP00007", File.ReadAllText(Path.Combine(Application.StartupPath, "CStationLog_Trend", "IMP00007", "IV1.Dat")))
         Assert.Equal(2, Host.Ui(Function() cfg.lvwDevice.Items.Count))
         Assert.Equal(12, Host.Ui(Function() g_MainForm.lvwDevice.Items.Count))
+        ' An older database, whose header table has no FOLDER column.
+        Dim old As String = Path.Combine(Out, "old.mdb")
+        Host.FileName = old
+        Host.Ui(Sub() cfg.btnCreate.PerformClick())
+        AddDevice(old, 1, "IMP00001")
+        Dim db As New General.OleDbCon(old, "", 1000, 10)
+        db.ExecuteSql("ALTER TABLE T_LOG_HEAD DROP COLUMN FOLDER")
+        db.Disconnect()
+        Host.Messages.Clear()
+        Host.FileName = old
+        Host.Ui(Sub() cfg.btnImport.PerformClick())
+        Host.WaitUntil(Function() Host.Messages.Contains(g_ClsAppMessage.GetMessage("Message046")), 30)
+        Assert.Equal({"3|IMP00001"}, Host.Rows(Live, "SELECT ID || '|' || RTRIM(SERIAL_NO) FROM T_LOG_HEAD WHERE ID = 3"))
         Close(cfg, "Cancel")
     End Sub
 
