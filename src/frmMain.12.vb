@@ -281,6 +281,7 @@ Partial Public Class frmMain
         Next
 
         '校正完讀取結果
+        Dim counter As Integer = 0
         While countDoneCalibrationNumber <> 0
             For Each l_Device As BaseDevice In g_Stations.ItemFromAddress(1).Devices
                 Try
@@ -318,7 +319,15 @@ Partial Public Class frmMain
                                 countDoneCalibrationNumber -= 1
                             Else
                                 ' -5 here means the result is not ready yet. booleanTmp stays
-                                ' True, so the device is polled again on the next pass.
+                                ' True, so the device is polled again on the next pass, up to 60
+                                ' times in all, as for the zero calibration.
+                                If counter > 60 Then
+                                    msg = g_ClsAppMessage.GetMessage("Message061")
+                                    WriteLogList(1, msg)
+                                    l_Device.err = -5
+                                    Err.Raise(vbObjectError + 513, , msg)
+                                End If
+                                counter += 1
                                 System.Threading.Thread.Sleep(1000) '校正結果還沒好 
                                 '第一次使用機器檢查程式所以再等等
                             End If

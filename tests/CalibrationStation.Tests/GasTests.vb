@@ -176,9 +176,20 @@ Public Class GasTests
         Host.Ui(Sub() result.btnOK.PerformClick())
         StationSim.Noise = Function(text, isReply) If(Not isReply AndAlso text.Substring(3, 8) = "02BP,W,1", Nothing, text)
         Run(g_MainForm.btnCalibration, "A0300001", "B0900001")
-        Results()
+        result = Results()
         StationSim.Noise = Nothing
         Assert.Equal({BaseDevice.EnumStatus.CalibrationError, BaseDevice.EnumStatus.CalibrationError}, Statuses())
+        ' A GX-2003 whose result is never ready (SUB to every S2,C) is given up after about a minute.
+        Host.Ui(Sub() result.btnOK.PerformClick())
+        StationSim.Noise = Function(text, isReply)
+                               If Not isReply OrElse text.Substring(3, 7) <> "01S2,C," Then Return text
+                               Dim body As String = text.Substring(0, 10) & ChrW(&H1A) & ChrW(3)
+                               Return body & g_Stations.ItemFromAddress(1).CalculateSum(body) & ChrW(4)
+                           End Function
+        Run(g_MainForm.btnCalibration, "A0300001")
+        Results()
+        StationSim.Noise = Nothing
+        Assert.Equal(BaseDevice.EnumStatus.CalibrationError, Statuses()(0))
     End Sub
 
     Public Shared Sub Bump()
