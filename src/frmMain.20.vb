@@ -17,9 +17,10 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Reads the docked detector's identity, settings, alarm levels and calibration data, then
     ''' stores one T_DEVICE row and one T_SENSOR row per recognised sensor in a single transaction.
-    ''' Returns 0 when the method completes, -9 on thread abort or when the inner database block
-    ''' throws, and -10 on any other exception. A failed device read does not stop the method: it
-    ''' sets flgExpFail, the record is still stored, and the failure is reported afterwards.
+    ''' Returns 0 when the method completes, -9 on thread abort, when the inner database block
+    ''' throws or when the last calibration cannot be read, and -10 on any other exception. Any
+    ''' other failed device read does not stop the method: it sets flgExpFail, the record is still
+    ''' stored, and the failure is reported afterwards.
     ''' </summary>
     Private Function InsertDeviceLog(ByVal dev As BaseDevice) As Integer
         ' 0 insert ok
@@ -502,13 +503,14 @@ Partial Public Class frmMain
                     intResult = dev.LastCalibrationHistoryRead(intMaxID, dbcon)
 
                     ' A failure here rolls back everything written in this transaction: the device
-                    ' row, the sensor rows and the histories. A new transaction is started so that
-                    ' the CommitTrans below has one to end, which means nothing from this run is
-                    ' stored.
+                    ' row, the sensor rows and the histories. Nothing from this run is stored, and
+                    ' -9 tells the caller so; the transaction begun again is closed, empty, with the
+                    ' connection in the Finally below.
                     If intResult <> 0 Then
                         dbcon.RollbackTrans()
                         dbcon.BeginTrans()
                         flgExpFail = True
+                        Return -9
                     End If
 
                     dbcon.CommitTrans()

@@ -141,8 +141,17 @@ Public Class DeviceTests
     End Function
 
     Public Shared Sub Detection()
+        ' A last calibration that cannot be read (NAK to each try) leaves the detector to be read
+        ' again on the next pass, which stores it.
+        Dim naks As Integer = 0
+        StationSim.Noise = Function(t, isReply)
+                               If isReply OrElse t.Substring(3, 6) <> "01SO,R" OrElse naks = g_Setting.MaxRetry Then Return t
+                               naks += 1
+                               Return t.Substring(0, t.Length - 3) & "ZZ" & t.Substring(t.Length - 1)
+                           End Function
         Start("C1 GX-2003 A03000001")
         Ready("A03000001")
+        StationSim.Noise = Nothing
         Host.WaitUntil(Function() Listed(Text("Message068", "A03000001", 0)), 5)
         Assert.Equal(BaseStation.EnumLED.ORANGE, Led(1))
         ' Another detector in the same cradle: the first is out, the new one is recorded.
