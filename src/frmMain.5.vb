@@ -119,6 +119,7 @@ Partial Public Class frmMain
             Dim strMsg As String
             strMsg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMsg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            PollingEnable(True)
         End Try
     End Sub
 
