@@ -131,9 +131,17 @@ Public Module Host
         Loop
     End Sub
 
-    ''' <summary>Writes the stand-in station's file (stubs/Station): which detectors are docked.</summary>
+    ''' <summary>
+    ''' Writes the stand-in station's file (stubs/Station): which detectors are docked. The station
+    ''' reads it before every frame; a write that meets that read (a sharing violation) is tried again.
+    ''' </summary>
     Public Sub Station(ByVal ParamArray lines As String())
-        File.WriteAllLines(Path.Combine(Folder, "station.txt"), lines)
+        Try
+            File.WriteAllLines(Path.Combine(Folder, "station.txt"), lines)
+        Catch ex As IOException
+            Threading.Thread.Sleep(50)
+            Station(lines)
+        End Try
     End Sub
 
     ''' <summary>The printer is CUPS's PDF queue: .ci/run sets it up, else it is set up here (as root).</summary>
