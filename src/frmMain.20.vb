@@ -504,12 +504,9 @@ Partial Public Class frmMain
 
                     ' A failure here rolls back everything written in this transaction: the device
                     ' row, the sensor rows and the histories. Nothing from this run is stored, and
-                    ' -9 tells the caller so; the transaction begun again is closed, empty, with the
-                    ' connection in the Finally below.
+                    ' -9 tells the caller so.
                     If intResult <> 0 Then
                         dbcon.RollbackTrans()
-                        dbcon.BeginTrans()
-                        flgExpFail = True
                         Return -9
                     End If
 

@@ -147,7 +147,7 @@ Public Class DeviceTests
         StationSim.Noise = Function(t, isReply)
                                If isReply OrElse t.Substring(3, 6) <> "01SO,R" OrElse naks = g_Setting.MaxRetry Then Return t
                                naks += 1
-                               Return t.Substring(0, t.Length - 3) & "ZZ" & t.Substring(t.Length - 1)
+                               Return StationTests.BadSum(t)
                            End Function
         Start("C1 GX-2003 A03000001")
         Ready("A03000001")

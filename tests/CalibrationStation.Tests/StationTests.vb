@@ -70,7 +70,7 @@ Public Class StationTests
                            End Function
     End Sub
 
-    Private Shared Function BadSum(ByVal frame As String) As String
+    Friend Shared Function BadSum(ByVal frame As String) As String
         Return frame.Substring(0, frame.Length - 3) & "ZZ" & frame.Substring(frame.Length - 1)
     End Function
 
