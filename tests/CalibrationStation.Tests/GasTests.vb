@@ -301,6 +301,8 @@ Public Class GasTests
         Dim tested As Date = CDate(log.SelectSqlScalar("SELECT MAX(TEST_DATE_PC) FROM T_TESTLOG"))
         Assert.InRange((tested - calibrated).TotalSeconds, 10, 60)
         Dim result As frmStatus = Owned(Of frmStatus)()
+        ' OK is clicked between two runs, once the bump test has ended.
+        Host.WaitUntil(Function() Host.Ui(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY), 60)
         Host.Ui(Sub() result.btnOK.PerformClick())
         Host.WaitUntil(Function() Host.Ui(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY AndAlso Not g_MainForm.OwnedForms.OfType(Of frmStatus)().Any()), 60)
         Assert.Equal(-1, g_LoadTestInterval)
